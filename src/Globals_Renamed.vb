@@ -31,6 +31,30 @@ Module Globals_Renamed
 	Public Const synDstr As Short = 254
 	Public Const synPhys As Short = 255
 
+	' The names the browser's code uses for the same codes.
+	Public Enum tSmiSyntax As Short
+		smiINT = synInt
+		smiOCTETSTR = synStr
+		smiNULL = synNull
+		smiOID = synOID
+		smiENUM = synEnum
+		smiSEQ = synSeq
+		smiIPADDRESS = synIP
+		smiCOUNTER = synCtr
+		smiTIMETICKS = synTime
+		smiSTR = synDstr
+		smiPHYSICAL = synPhys
+	End Enum
+
+	Public Enum tPacketEnum As Short
+		ptSetDatRequest = lrSET
+	End Enum
+
+	Public Const ctsNoAccess As Short = accNone
+	Public Const ctsReadOnly As Short = accRead
+	Public Const ctsReadWrite As Short = accBoth
+	Public Const ctsWriteOnly As Short = accWrite
+
 	Public Const sysObjectID As Short = 2
 	Public Const sysName As Short = 5
 	'---- TFTP Constants
