@@ -1852,7 +1852,7 @@ NoFileHandling:
                     End If
 
                     ' Before leaving remove the Number node
-                    Tree1.Nodes.Remove(Tree1.Nodes.Find(sFrame & sUpFrame & iMibSlotNumberIndex & "-0", True)(0))
+                    Tree1.Nodes.Find(sFrame & sUpFrame & iMibSlotNumberIndex & "-0", True)(0).Remove()
 
                     ' Bring the node into view
                     nodeOneOrOther.EnsureVisible()

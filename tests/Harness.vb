@@ -1,0 +1,123 @@
+Imports System.Reflection
+Imports System.Runtime.ExceptionServices
+Imports System.Threading
+
+''' <summary>
+''' Runs the tests' UI work on one thread, where the program's default frmMain lives beside an
+''' in-process stand-in frame, and closes the message boxes the program shows, keeping their texts.
+''' </summary>
+Friend Module Harness
+    Private ReadOnly Work As New Concurrent.BlockingCollection(Of Action)
+    Private UiThread As Thread
+    Private DialogCloser As Windows.Forms.Timer
+    Public Frame As FrameStub.FrameStub
+    Public ReadOnly Messages As New List(Of String)
+    Public DialogAnswer As DialogResult = DialogResult.OK
+
+    Public ReadOnly Property Folder As String
+        Get
+            Return My.Application.Info.DirectoryPath
+        End Get
+    End Property
+
+    Public Sub OnUi(body As Action)
+        SyncLock Work
+            If UiThread Is Nothing Then
+                UiThread = New Thread(Sub()
+                                          For Each a In Work.GetConsumingEnumerable()
+                                              a()
+                                          Next
+                                      End Sub)
+                UiThread.SetApartmentState(ApartmentState.STA)
+                UiThread.IsBackground = True
+                UiThread.Start()
+            End If
+        End SyncLock
+        Dim failure As ExceptionDispatchInfo = Nothing
+        Dim done As New ManualResetEventSlim
+        Work.Add(Sub()
+                     Try
+                         Messages.Clear()
+                         DialogAnswer = DialogResult.OK
+                         body()
+                     Catch ex As Exception
+                         failure = ExceptionDispatchInfo.Capture(ex)
+                     End Try
+                     done.Set()
+                 End Sub)
+        done.Wait()
+        If failure IsNot Nothing Then failure.Throw()
+    End Sub
+
+    ''' <summary>The program's main form, loaded once with two frames: Frame 1 is the stand-in, Frame 2 answers nothing.</summary>
+    Public Function Browser() As frmMain
+        If Frame Is Nothing Then
+            Frame = New FrameStub.FrameStub(FreePort(), IO.Path.Combine(Folder, "Mibs", "FENROVIO-MIB.my"))
+            IO.File.WriteAllText(IO.Path.Combine(Folder, "IRTsnmp.ini"),
+                                 "127.0.0.1,Frame 1,0@public," & Frame.Port & ",127.0.0.1,Frame 2,0@public," & FreePort() & ",")
+            DialogCloser = New Windows.Forms.Timer With {.Interval = 50}
+            AddHandler DialogCloser.Tick, AddressOf CloseDialogs
+            DialogCloser.Start()
+            PrjBrowseW.My.MyProject.Forms.frmMain.Show()
+            Pump(0.5)
+        End If
+        Return PrjBrowseW.My.MyProject.Forms.frmMain
+    End Function
+
+    Private Function FreePort() As Integer
+        Using probe As New Net.Sockets.UdpClient(New Net.IPEndPoint(Net.IPAddress.Loopback, 0))
+            Return CType(probe.Client.LocalEndPoint, Net.IPEndPoint).Port
+        End Using
+    End Function
+
+    Private Sub CloseDialogs(sender As Object, e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
+                Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                f.DialogResult = DialogAnswer
+                f.Close()
+            End If
+        Next
+    End Sub
+
+    Public Sub Pump(seconds As Double)
+        Dim until = DateTime.Now.AddSeconds(seconds)
+        While DateTime.Now < until
+            Application.DoEvents()
+            Thread.Sleep(5)
+        End While
+    End Sub
+
+    Public Sub WaitFor(condition As Func(Of Boolean), Optional seconds As Double = 10)
+        Dim until = DateTime.Now.AddSeconds(seconds)
+        While Not condition()
+            If DateTime.Now > until Then Throw New TimeoutException("the program did not get there in " & seconds & " s")
+            Application.DoEvents()
+            Thread.Sleep(5)
+        End While
+    End Sub
+
+    Public Function Mib(name As String) As Integer
+        Return Array.FindIndex(MibData, Function(m) m.mtsName = name)
+    End Function
+
+    Public Function Node(f As frmMain, text As String) As TreeNode
+        Return AllNodes(f.Tree1.Nodes).First(Function(n) n.Text.StartsWith(text))
+    End Function
+
+    Public Function AllNodes(nodes As TreeNodeCollection) As IEnumerable(Of TreeNode)
+        Return nodes.Cast(Of TreeNode).SelectMany(Function(n) {n}.Concat(AllNodes(n.Nodes)))
+    End Function
+
+    ''' <summary>A left click on a node, as the tree raises it, then the walk it starts until it ends.</summary>
+    Public Sub ClickNode(f As frmMain, n As TreeNode, Optional button As MouseButtons = MouseButtons.Left)
+        RaiseMouse(f, "OnNodeMouseClick", n, button, n.Bounds.X + 2)
+        WaitFor(Function() Not f.Timer1.Enabled)
+    End Sub
+
+    Public Sub RaiseMouse(f As frmMain, method As String, n As TreeNode, button As MouseButtons, x As Integer)
+        f.Tree1.SelectedNode = n
+        GetType(TreeView).GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance) _
+            .Invoke(f.Tree1, {New TreeNodeMouseClickEventArgs(n, button, If(method = "OnNodeMouseClick", 1, 2), x, n.Bounds.Y + 2)})
+    End Sub
+End Module
