@@ -111,11 +111,13 @@ Friend Module Harness
 
     ''' <summary>A left click on a node, as the tree raises it, then the walk it starts until it ends.</summary>
     Public Sub ClickNode(f As frmMain, n As TreeNode, Optional button As MouseButtons = MouseButtons.Left)
+        n.EnsureVisible()
         RaiseMouse(f, "OnNodeMouseClick", n, button, n.Bounds.X + 2)
         WaitFor(Function() Not f.Timer1.Enabled)
     End Sub
 
     Public Sub RaiseMouse(f As frmMain, method As String, n As TreeNode, button As MouseButtons, x As Integer)
+        n.EnsureVisible()
         f.Tree1.SelectedNode = n
         GetType(TreeView).GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance) _
             .Invoke(f.Tree1, {New TreeNodeMouseClickEventArgs(n, button, If(method = "OnNodeMouseClick", 1, 2), x, n.Bounds.Y + 2)})
