@@ -1,10 +1,6 @@
 ' Stand-in for a FENROVIO frame (a device, not rebuilt): it answers the browser's SNMP v1
 ' GETNEXT and SET on 127.0.0.1, sends a trap after each SET and plays the update responder of
 ' the module in update mode. Its objects come from the MIB file the browser reads.
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Text
-Imports System.Text.RegularExpressions
 
 Public Class FrameStub
     Private Class Entry

@@ -1,22 +1,4 @@
-Imports System.Reflection
-
 Public Class BrowseTests
-    Private Shared Function Slot1(f As frmMain) As TreeNode
-        ClickNode(f, f.Tree1.Nodes(0))
-        Dim slot = Node(f, "Slot 1 ")
-        ClickNode(f, slot)
-        Return slot
-    End Function
-
-    ''' <summary>A double click on the node, then the text typed into the entry box and Enter.</summary>
-    Private Shared Sub SetValue(f As frmMain, n As TreeNode, text As String, Optional x As Integer = -1)
-        RaiseMouse(f, "OnNodeMouseDoubleClick", n, MouseButtons.Left, If(x < 0, n.Bounds.X + 2, x))
-        Assert.True(f.txtDataEntry.Visible)
-        f.txtDataEntry.Text = text
-        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.txtDataEntry, {New KeyEventArgs(Keys.Enter)})
-        WaitFor(Function() Not f.Timer1.Enabled AndAlso Not f.txtDataEntry.ReadOnly)
-    End Sub
-
     <Fact>
     Public Sub ClickOnAFrameWalksItsControllerToTheEnd()
         OnUi(Sub()

@@ -1,7 +1,3 @@
-Imports System.Reflection
-Imports System.Runtime.ExceptionServices
-Imports System.Threading
-
 ''' <summary>
 ''' Runs the tests' UI work on one thread, where the program's default frmMain lives beside an
 ''' in-process stand-in frame, and closes the message boxes the program shows, keeping their texts.
@@ -13,6 +9,9 @@ Friend Module Harness
     Public Frame As FrameStub.FrameStub
     Public ReadOnly Messages As New List(Of String)
     Public DialogAnswer As DialogResult = DialogResult.OK
+    ''' <summary>What a test does with the next other modal form while it is open; the form is closed after it.</summary>
+    Public OnDialog As Action(Of Form)
+    Private DialogFailure As ExceptionDispatchInfo
 
     Public ReadOnly Property Folder As String
         Get
@@ -39,7 +38,10 @@ Friend Module Harness
                      Try
                          Messages.Clear()
                          DialogAnswer = DialogResult.OK
+                         OnDialog = Nothing
+                         DialogFailure = Nothing
                          body()
+                         If DialogFailure IsNot Nothing Then DialogFailure.Throw()
                      Catch ex As Exception
                          failure = ExceptionDispatchInfo.Capture(ex)
                      End Try
@@ -76,6 +78,16 @@ Friend Module Harness
                 Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                 f.DialogResult = DialogAnswer
                 f.Close()
+            ElseIf f.Modal AndAlso f.Visible AndAlso OnDialog IsNot Nothing Then
+                Dim act = OnDialog
+                OnDialog = Nothing
+                Try
+                    act(f)
+                Catch ex As Exception
+                    DialogFailure = ExceptionDispatchInfo.Capture(ex)
+                Finally
+                    f.Close()
+                End Try
             End If
         Next
     End Sub
@@ -114,6 +126,22 @@ Friend Module Harness
         n.EnsureVisible()
         RaiseMouse(f, "OnNodeMouseClick", n, button, n.Bounds.X + 2)
         WaitFor(Function() Not f.Timer1.Enabled)
+    End Sub
+
+    Public Function Slot1(f As frmMain) As TreeNode
+        ClickNode(f, f.Tree1.Nodes(0))
+        Dim slot = Node(f, "Slot 1 ")
+        ClickNode(f, slot)
+        Return slot
+    End Function
+
+    ''' <summary>A double click on the node, then the text typed into the entry box and Enter.</summary>
+    Public Sub SetValue(f As frmMain, n As TreeNode, text As String, Optional x As Integer = -1)
+        RaiseMouse(f, "OnNodeMouseDoubleClick", n, MouseButtons.Left, If(x < 0, n.Bounds.X + 2, x))
+        Assert.True(f.txtDataEntry.Visible)
+        f.txtDataEntry.Text = text
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.txtDataEntry, {New KeyEventArgs(Keys.Enter)})
+        WaitFor(Function() Not f.Timer1.Enabled AndAlso Not f.txtDataEntry.ReadOnly)
     End Sub
 
     Public Sub RaiseMouse(f As frmMain, method As String, n As TreeNode, button As MouseButtons, x As Integer)
