@@ -77,7 +77,7 @@ Public Class frmUpload
         ' set the firmware platform file name
         ' get the slot number from the name of the selected node in the treeview
         sCurrentFrame = frmMain.Tree1.SelectedNode.Name(0)
-        txtFrame.Text = Options(Val(sCurrentFrame), 1)
+        txtFrame.Text = Options(Asc(sCurrentFrame) - Asc("A"), 1)
         txtBytesSent.Text = ""
 
         ' find out what type of module this is using the NoAgent proceedure in WriteToFile
@@ -366,7 +366,7 @@ Public Class frmUpload
             ' Check the type of transfer that the response is to.
             If TftpReceived(1) = 4 Then   ' the acknowledge code is 04
                 ' discard acknowledges with another in the queue and which are duplicated
-                If TftpReceived(2) = TftpBlockMin1Bytes(1) And TftpReceived(3) = TftpBlockMin1Bytes(2) Then
+                If TftpReceived(2) = TftpBlockMin1Bytes(1) And TftpReceived(3) = TftpBlockMin1Bytes(0) Then
                     ' Got a response to the previous block that has not yet been dealt with
                     TftpClient.Send(FileBuf, TftpBytesLastSent + 4, TftpEndPoint)
                     timerTftp.Enabled = True

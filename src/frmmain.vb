@@ -2618,7 +2618,7 @@ SnmpPacketProcessingExit:
     Public Sub UpdateOff(ByVal Frame As String, ByVal Value As String)
         Tree1.SelectedNode = Tree1.Nodes.Find(Frame & ("0") & CStr(iMibUpdateIndex) & ("-0"), True)(0)
 
-        txtRxCommunity.Text = "0" & Options(Frame, 2).Substring(1)
+        txtRxCommunity.Text = "0" & Options(Asc(Frame) - Asc("A"), 2).Substring(1)
 
         txtDataEntry.Text = Value
 

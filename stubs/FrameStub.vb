@@ -84,6 +84,11 @@ Public Class FrameStub
         End Select
     End Function
 
+    ''' <summary>The bytes the module of a slot got in its last upload.</summary>
+    Public Function Uploaded(slotNo As Integer) As Byte()
+        Return Slots(slotNo).Upload
+    End Function
+
     Private Sub LoadMib(text As String, moduleSlots As String())
         Names("sysDescr") = {1, 3, 6, 1, 2, 1, 1, 1} : Names("sysObjectID") = {1, 3, 6, 1, 2, 1, 1, 2}
         Names("sysUpTime") = {1, 3, 6, 1, 2, 1, 1, 3} : Names("sysContact") = {1, 3, 6, 1, 2, 1, 1, 4}

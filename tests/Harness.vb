@@ -86,7 +86,7 @@ Friend Module Harness
                 Catch ex As Exception
                     DialogFailure = ExceptionDispatchInfo.Capture(ex)
                 Finally
-                    f.Close()
+                    If f.DialogResult = DialogResult.None Then f.Close()
                 End Try
             End If
         Next
