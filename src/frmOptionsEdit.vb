@@ -119,7 +119,9 @@ Friend Class frmOptionsEdit
         ' The form closes even if the write fails, and by then Options already holds the edits.
         Me.Close()
     End Sub
-    Private Sub dgvOptions_CellValidated(sender As Object, e As DataGridViewCellEventArgs) Handles dgvOptions.CellValidated
+    ' Mono raises CellValidated before it stores the edited value, CellEndEdit after it: the rules
+    ' run on both, and running them twice changes nothing.
+    Private Sub dgvOptions_CellValidated(sender As Object, e As DataGridViewCellEventArgs) Handles dgvOptions.CellValidated, dgvOptions.CellEndEdit
         Dim sRow As Short = 0
         ' formatting rules
         '   1. if IP Address col

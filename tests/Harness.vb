@@ -5,7 +5,6 @@
 Friend Module Harness
     Private ReadOnly Work As New Concurrent.BlockingCollection(Of Action)
     Private UiThread As Thread
-    Private DialogCloser As Windows.Forms.Timer
     Public Frame As FrameStub.FrameStub
     Public ReadOnly Messages As New List(Of String)
     Public DialogAnswer As DialogResult = DialogResult.OK
@@ -57,9 +56,11 @@ Friend Module Harness
             Frame = New FrameStub.FrameStub(FreePort(), IO.Path.Combine(Folder, "Mibs", "FENROVIO-MIB.my"))
             IO.File.WriteAllText(IO.Path.Combine(Folder, "IRTsnmp.ini"),
                                  "127.0.0.1,Frame 1,0@public," & Frame.Port & ",127.0.0.1,Frame 2,0@public," & FreePort() & ",")
-            DialogCloser = New Windows.Forms.Timer With {.Interval = 50}
-            AddHandler DialogCloser.Tick, AddressOf CloseDialogs
-            DialogCloser.Start()
+            For Each handler In New EventHandler() {AddressOf CloseMessageBoxes, AddressOf ActOnDialog}
+                Dim closer As New Windows.Forms.Timer With {.Interval = 50}
+                AddHandler closer.Tick, handler
+                closer.Start()
+            Next
             PrjBrowseW.My.MyProject.Forms.frmMain.Show()
             Pump(0.5)
         End If
@@ -72,24 +73,29 @@ Friend Module Harness
         End Using
     End Function
 
-    Private Sub CloseDialogs(sender As Object, e As EventArgs)
+    Private Sub CloseMessageBoxes(sender As Object, e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
                 Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                 f.DialogResult = DialogAnswer
                 f.Close()
-            ElseIf f.Modal AndAlso f.Visible AndAlso OnDialog IsNot Nothing Then
-                Dim act = OnDialog
-                OnDialog = Nothing
-                Try
-                    act(f)
-                Catch ex As Exception
-                    DialogFailure = ExceptionDispatchInfo.Capture(ex)
-                Finally
-                    If f.DialogResult = DialogResult.None Then f.Close()
-                End Try
             End If
         Next
+    End Sub
+
+    ''' <summary>On its own timer, so that a message box shown inside the test's action is still closed.</summary>
+    Private Sub ActOnDialog(sender As Object, e As EventArgs)
+        Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Modal AndAlso x.Visible AndAlso x.GetType().Name <> "MessageBoxForm")
+        If f Is Nothing OrElse OnDialog Is Nothing Then Return
+        Dim act = OnDialog
+        OnDialog = Nothing
+        Try
+            act(f)
+        Catch ex As Exception
+            DialogFailure = ExceptionDispatchInfo.Capture(ex)
+        Finally
+            If f.DialogResult = DialogResult.None Then f.Close()
+        End Try
     End Sub
 
     Public Sub Pump(seconds As Double)
