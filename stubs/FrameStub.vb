@@ -65,8 +65,8 @@ Public Class FrameStub
         Snmp = New UdpClient(New IPEndPoint(IPAddress.Loopback, port))
         Tftp = New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
         LoadMib(IO.File.ReadAllText(mibFile), moduleSlots.Split(","c))
-        Snmp.BeginReceive(AddressOf SnmpReceived, Nothing)
-        Tftp.BeginReceive(AddressOf TftpReceived, Nothing)
+        Listen(Snmp, AddressOf Answer)
+        Listen(Tftp, AddressOf Respond)
     End Sub
 
     Public Sub Close()
@@ -109,7 +109,6 @@ Public Class FrameStub
         For Each m As Match In Regex.Matches(text, "(\w+)\s+TRAP-TYPE\s+ENTERPRISE\s+(\w+).*?::=\s*(\d+)", RegexOptions.Singleline)
             TrapNumbers(m.Groups(2).Value) = CInt(m.Groups(3).Value)
         Next
-        Dim products = Names("fenrovioProducts")
         Dim moduleProduct = order.First(Function(n) syntax(n) = "" AndAlso parent(n) = "fenrovioProducts" AndAlso n <> "fenrovioPSU" AndAlso n <> "noAgent")
         For s = 0 To 12
             Slots(s) = New Slot With {.Product = Names(If(s = 0, "fenrovioPSU", If(moduleSlots.Contains(Hex(s)), moduleProduct, "noAgent")))}
@@ -138,16 +137,16 @@ Public Class FrameStub
                     Dim indexColumn = order.First(Function(n) parent(n) = entry)
                     Dim rows = CInt(Regex.Match(syntax(indexColumn), "\.\.(\d+)").Groups(1).Value)
                     For r = 1 To rows
-                        Add(sl, name, r, tag, InitialValue(name, tag, syntax(name), r, s, products), writable)
+                        Add(sl, name, r, tag, InitialValue(name, tag, syntax(name), r, s), writable)
                     Next
                 Else
-                    Add(sl, name, 0, tag, InitialValue(name, tag, syntax(name), 0, s, products), writable)
+                    Add(sl, name, 0, tag, InitialValue(name, tag, syntax(name), 0, s), writable)
                 End If
             Next
         Next
     End Sub
 
-    Private Function InitialValue(name As String, tag As Byte, syn As String, row As Integer, s As Integer, products As Integer()) As Byte()
+    Private Function InitialValue(name As String, tag As Byte, syn As String, row As Integer, s As Integer) As Byte()
         Select Case name
             Case "slotOID" : Return EncodeOid(Slots(row).Product)
             Case "updateMode" : Return Encoding.ASCII.GetBytes("off (14)")
@@ -162,7 +161,6 @@ Public Class FrameStub
                 Return Encode(0)
             Case &H40 : Return {127, 0, 0, 1}
             Case &H41, &H43 : Return Nothing
-            Case 6 : Return EncodeOid(products)
         End Select
         If syn.StartsWith("OCTET STRING") Then Return {0, 0, 0, 0}
         If syn.StartsWith("PhysAddress") Then Return Encoding.ASCII.GetBytes("00005E0053" & s.ToString("X2"))
@@ -186,23 +184,25 @@ Public Class FrameStub
 
     ' ---- SNMP v1 ----
 
-    Private Sub SnmpReceived(ar As IAsyncResult)
-        Dim from As New IPEndPoint(IPAddress.Any, 0)
-        Dim packet As Byte()
+    ''' <summary>Hands each datagram of the socket to the handler, then waits for the next one.</summary>
+    Private Sub Listen(socket As UdpClient, handler As Action(Of Byte(), IPEndPoint))
         Try
-            packet = Snmp.EndReceive(ar, from)
-        Catch ex As ObjectDisposedException
-            Return
-        Catch ex As SocketException
-            packet = Nothing
-        End Try
-        Try
-            If packet IsNot Nothing Then Answer(packet, from)
-        Catch ex As Exception When TypeOf ex Is IndexOutOfRangeException OrElse TypeOf ex Is ArgumentException OrElse TypeOf ex Is FormatException
-            ' Not a request this frame understands: no answer.
-        End Try
-        Try
-            Snmp.BeginReceive(AddressOf SnmpReceived, Nothing)
+            socket.BeginReceive(Sub(ar)
+                                    Dim from As New IPEndPoint(IPAddress.Any, 0)
+                                    Dim packet As Byte() = Nothing
+                                    Try
+                                        packet = socket.EndReceive(ar, from)
+                                    Catch ex As ObjectDisposedException
+                                        Return
+                                    Catch ex As SocketException
+                                    End Try
+                                    Try
+                                        If packet IsNot Nothing AndAlso packet.Length >= 4 Then handler(packet, from)
+                                    Catch ex As Exception When TypeOf ex Is IndexOutOfRangeException OrElse TypeOf ex Is ArgumentException OrElse TypeOf ex Is FormatException
+                                        ' Not a packet this frame understands: no answer.
+                                    End Try
+                                    Listen(socket, handler)
+                                End Sub, Nothing)
         Catch ex As ObjectDisposedException
         End Try
     End Sub
@@ -308,22 +308,6 @@ Public Class FrameStub
 
     ' ---- The update responder (TFTP-style) of the module in update mode ----
 
-    Private Sub TftpReceived(ar As IAsyncResult)
-        Dim from As New IPEndPoint(IPAddress.Any, 0)
-        Dim packet As Byte() = Nothing
-        Try
-            packet = Tftp.EndReceive(ar, from)
-        Catch ex As ObjectDisposedException
-            Return
-        Catch ex As SocketException
-        End Try
-        If packet IsNot Nothing AndAlso packet.Length >= 4 Then Respond(packet, from)
-        Try
-            Tftp.BeginReceive(AddressOf TftpReceived, Nothing)
-        Catch ex As ObjectDisposedException
-        End Try
-    End Sub
-
     Private Sub Respond(packet As Byte(), from As IPEndPoint)
         If UpdateSlot = 14 Then
             TftpSend(ErrorPacket(&H20, "no module is in update mode"), from)
@@ -382,7 +366,7 @@ Public Class FrameStub
 
     ' ---- BER ----
 
-    ''' <summary>Tag position's length: (tag, start of the value, length of the value).</summary>
+    ''' <summary>The element at p: (tag, start of its value, length of its value).</summary>
     Private Shared Function ReadTlv(b As Byte(), p As Integer) As Tuple(Of Byte, Integer, Integer)
         Dim length As Integer = b(p + 1)
         Dim start = p + 2

@@ -50,17 +50,25 @@ Public Class UploadTests
         WaitFor(Function() Log(u).Contains("Upload verified"))
     End Sub
 
-    Private Shared Sub ExitUpdate(f As frmMain, u As frmUpload)
-        u.btnExit.PerformClick()
-        WaitFor(Function() Not f.Timer1.Enabled)
+    ''' <summary>The body with the upload form open (timer interval updateTime s); Exit afterwards.</summary>
+    Private Shared Sub Updating(body As Action(Of frmMain, frmUpload), Optional updateTime As Integer = 10)
+        OnUi(Sub()
+                 Dim f = Browser()
+                 f.UpdateTime = updateTime
+                 Dim u = OpenUpdate(f)
+                 Try
+                     body(f, u)
+                 Finally
+                     f.UpdateTime = 10
+                     u.btnExit.PerformClick()
+                     WaitFor(Function() Not f.Timer1.Enabled)
+                 End Try
+             End Sub)
     End Sub
 
     <Fact>
     Public Sub AModuleTakesAFirmwareFileAndUpdateModeGoesBackOff()
-        OnUi(Sub()
-                 Dim f = Browser()
-                 Dim u = OpenUpdate(f)
-                 Try
+        Updating(Sub(f, u)
                      Assert.Equal({"Frame 1", "1", "fmx4100"}, {u.txtFrame.Text, u.txtSlot.Text, u.txtType.Text})
                      Upload(u, Firmware(f, "fmx4100", 1300))
                      Assert.Equal("1300", u.txtBytesSent.Text)
@@ -68,54 +76,37 @@ Public Class UploadTests
                      u.btnReprogram.PerformClick()
                      WaitFor(Function() Log(u).Count(Function(l) l = "Running on default program") = 2)
                      Assert.Contains("Temporary program copied to default area", Log(u))
-                 Finally
-                     ExitUpdate(f, u)
-                 End Try
+                 End Sub)
+        OnUi(Sub()
                  Assert.Equal("off (14)", Frame.ValueText(0, "updateMode", 0))
-                 Assert.EndsWith(": off (14)", Node(f, "updateMode").Text)
+                 Assert.EndsWith(": off (14)", Node(Browser(), "updateMode").Text)
              End Sub)
     End Sub
 
     <Fact>
     Public Sub OnlyAFileForTheModuleTypeIsTaken()
-        OnUi(Sub()
-                 Dim f = Browser()
-                 Dim u = OpenUpdate(f)
-                 Try
+        Updating(Sub(f, u)
                      Choose(u, Firmware(f, "fenrovioPSU", 600))
                      Choose(u, Nothing)
                      Assert.Equal({"The file selected is not for an fmx4100 module.", "No useable file was selected. Upload will be abandoned"}, Messages.ToArray())
                      Assert.False(u.btnUpload.Enabled)
-                 Finally
-                     ExitUpdate(f, u)
-                 End Try
-             End Sub)
+                 End Sub)
     End Sub
 
     <Fact>
     Public Sub ALostBlockGoesAgain()
-        OnUi(Sub()
-                 Dim f = Browser()
-                 Dim u = OpenUpdate(f)
-                 Try
+        Updating(Sub(f, u)
                      Dim retries = f.iStats(9)
                      Frame.LoseDataBlock = 2
                      Upload(u, Firmware(f, "fmx4100", 1300))
                      Assert.Equal(retries + 1UI, f.iStats(9))
                      Assert.Equal(IO.File.ReadAllBytes(IO.Path.Combine(IO.Path.GetTempPath(), "fmx4100.bin")), Frame.Uploaded(1))
-                 Finally
-                     ExitUpdate(f, u)
-                 End Try
-             End Sub)
+                 End Sub)
     End Sub
 
     <Fact>
     Public Sub TryAndRestoreSwitchTheProgramAndAnUnansweredCommandTimesOut()
-        OnUi(Sub()
-                 Dim f = Browser()
-                 f.UpdateTime = 1
-                 Dim u = OpenUpdate(f)
-                 Try
+        Updating(Sub(f, u)
                      Upload(u, Firmware(f, "fmx4100", 700))
                      GetType(Form).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(u, {New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0)})
                      Assert.True(u.btnTry.Visible)
@@ -128,10 +119,6 @@ Public Class UploadTests
                      u.btnTry.PerformClick()
                      WaitFor(Function() Messages.Count > 0)
                      Assert.Equal({"The request to change the operating program timed out."}, Messages.ToArray())
-                 Finally
-                     f.UpdateTime = 10
-                     ExitUpdate(f, u)
-                 End Try
-             End Sub)
+                 End Sub, updateTime:=1)
     End Sub
 End Class
