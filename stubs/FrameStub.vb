@@ -61,17 +61,12 @@ Public Class FrameStub
         End Get
     End Property
 
-    Public Sub New(port As Integer, mibFile As String, Optional moduleSlots As String = "1,3")
+    Public Sub New(port As Integer, mibFile As String)
         Snmp = New UdpClient(New IPEndPoint(IPAddress.Loopback, port))
         Tftp = New UdpClient(New IPEndPoint(IPAddress.Loopback, 0))
-        LoadMib(IO.File.ReadAllText(mibFile), moduleSlots.Split(","c))
+        LoadMib(IO.File.ReadAllText(mibFile), {"1", "3"})
         Listen(Snmp, AddressOf Answer)
         Listen(Tftp, AddressOf Respond)
-    End Sub
-
-    Public Sub Close()
-        Snmp.Close()
-        Tftp.Close()
     End Sub
 
     ''' <summary>The value the slot holds for a name and instance, as the browser shows text.</summary>
