@@ -105,11 +105,13 @@ Public Class FrameStub
             TrapNumbers(m.Groups(2).Value) = CInt(m.Groups(3).Value)
         Next
         Dim moduleProduct = order.First(Function(n) syntax(n) = "" AndAlso parent(n) = "fenrovioProducts" AndAlso n <> "fenrovioPSU" AndAlso n <> "noAgent")
+        Dim productNames(12) As String
         For s = 0 To 12
-            Slots(s) = New Slot With {.Product = Names(If(s = 0, "fenrovioPSU", If(moduleSlots.Contains(Hex(s)), moduleProduct, "noAgent")))}
+            productNames(s) = If(s = 0, "fenrovioPSU", If(moduleSlots.Contains(Hex(s)), moduleProduct, "noAgent"))
+            Slots(s) = New Slot With {.Product = Names(productNames(s))}
         Next
         For s = 0 To 12
-            Dim productName = If(s = 0, "fenrovioPSU", If(moduleSlots.Contains(Hex(s)), moduleProduct, "noAgent"))
+            Dim productName = productNames(s)
             If productName = "noAgent" Then Continue For
             Dim sl = Slots(s)
             Add(sl, "sysDescr", 0, 4, Encoding.ASCII.GetBytes("FENROVIO " & productName & " in slot " & s), False)
