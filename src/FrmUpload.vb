@@ -330,7 +330,8 @@ Public Class frmUpload
             ' receive chain stops here.
             Exit Sub
         Catch ExceptItem As SocketException
-            Exit Sub
+            ' An unreachable report, as while the module reboots, ends only this receive.
+            TftpClient.BeginReceive(AddressOf TftpHandling, 0)
         Catch ExceptItem As Exception
             MsgBox(ExceptItem.Message)
         End Try

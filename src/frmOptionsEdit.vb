@@ -66,10 +66,10 @@ Friend Class frmOptionsEdit
         ' This is true only when no row has an IP address, and also when the grid has no rows at
         ' all.
         If iLooper = dgvOptions.Rows.Count Then
-            Options(0, 0) = "192.168.0.100"
-            Options(0, 1) = ""
-            Options(0, 2) = "0@public"
-            Options(0, 3) = "161"
+            dgvOptions(0, 0).Value = "192.168.0.100"
+            dgvOptions(1, 0).Value = ""
+            dgvOptions(2, 0).Value = "0@public"
+            dgvOptions(3, 0).Value = "161"
             iLooper = MsgBox("The list is empty, so a default row has been inserted", MsgBoxStyle.Information, "Empty List")
         End If
 

@@ -465,6 +465,8 @@ NoFileHandling:
 
         ' Remove the tabs -
         sRawData = sRawData.Replace(vbTab, " ")
+        ' End every line with CR LF and the text with a blank line, as the searches below expect
+        sRawData = sRawData.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf) & vbCrLf & vbCrLf
 
         ReDim sRawDataNoLineFeeds(sRawData.Length - 1)
 
@@ -1173,6 +1175,9 @@ NoFileHandling:
 
         Catch ex As System.ObjectDisposedException
             Exit Sub
+        Catch ex As System.Net.Sockets.SocketException
+            ' A port unreachable report of an earlier request ends only this receive
+            MyUdpClient.BeginReceive(AddressOf UdpHandling, 0)
         End Try
 
     End Sub
@@ -2459,11 +2464,13 @@ SnmpPacketProcessingExit:
 
                         sListing = Split(MibData(iIndex).mtsEnum, ",", -1, CompareMethod.Binary)
 
-                        If (UBound(sListing) >= iChocolate - 1) Then
-                            iListNum = sListing(iChocolate - 1).IndexOf("(")
-                            sValue = sListing(iChocolate - 1).Substring(0, iListNum)
-
-                        End If
+                        ' The label whose number in brackets is the value
+                        For li = 0 To UBound(sListing)
+                            iListNum = sListing(li).IndexOf("(")
+                            If (iListNum > 0) AndAlso (Val(sListing(li).Substring(iListNum + 1)) = iChocolate) Then
+                                sValue = sListing(li).Substring(0, iListNum)
+                            End If
+                        Next li
                     End If
                 End If
             Case 67S ' TimeTicks

@@ -70,6 +70,19 @@ Public Class BrowseTests
                  WaitFor(Function() Not f.Timer1.Enabled)
                  Assert.Equal("3", Frame.ValueText(1, "fmxMode", 0))
                  Assert.EndsWith(": test", find("fmxMode").Text)
+                 ' An enumeration numbered from 0: the value shows the label of its number.
+                 Dim mode = Mib("fmxMode"), labels = MibData(mode).mtsEnum
+                 MibData(mode).mtsEnum = " idle(0), off(1), on(2), test(3) "
+                 Try
+                     RaiseMouse(f, "OnNodeMouseDoubleClick", find("fmxMode"), MouseButtons.Left, find("fmxMode").Bounds.X + 2)
+                     f.cmsEnum.Items(0).PerformClick()
+                     f.cmsEnum.Close()
+                     WaitFor(Function() Not f.Timer1.Enabled)
+                 Finally
+                     MibData(mode).mtsEnum = labels
+                 End Try
+                 Assert.Equal("0", Frame.ValueText(1, "fmxMode", 0))
+                 Assert.EndsWith(": idle", find("fmxMode").Text)
                  ' Table column: the x position picks the row.
                  Dim level = find("fmxChannelLevel")
                  Dim pitch = level.Bounds.Width \ (level.Text.Count(Function(c) c = ":"c) + 1)

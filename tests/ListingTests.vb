@@ -56,7 +56,7 @@ Public Class ListingTests
         OnUi(Sub()
                  Dim f = Browser()
                  Dim kept As Boolean, filled As String() = Nothing, community = ""
-                 Dim secondPort = Globals_Renamed.Options(1, 3)
+                 Dim firstPort = Globals_Renamed.Options(0, 3), secondPort = Globals_Renamed.Options(1, 3)
                  Options(f, Sub(g)
                                 Assert.Equal(26, g.Rows.Count)
                                 kept = Edit(g, 0, 2, "127.0.0.300")
@@ -81,8 +81,15 @@ Public Class ListingTests
                  ' Exit leaves the frames as they are; then the first start's frames come back.
                  Options(f, Sub(g) Edit(g, 1, 0, "Lost"), save:=False)
                  Assert.Equal({"A00-0 Studio", "C00-0 Frame 2"}, Frames(f))
+                 ' With no address left, Save writes the default row.
                  Options(f, Sub(g)
-                                Edit(g, 1, 0, "Frame 1")
+                                Edit(g, 0, 0, "")
+                                Edit(g, 0, 2, "")
+                            End Sub)
+                 Assert.Equal("The list is empty, so a default row has been inserted", Messages.Last())
+                 Assert.StartsWith("192.168.0.100,,0@public,161,,,,,,,,,", IO.File.ReadAllText(IO.Path.Combine(Folder, "IRTsnmp.ini")))
+                 Options(f, Sub(g)
+                                Edit(g, 0, 0, "127.0.0.1") : Edit(g, 1, 0, "Frame 1") : Edit(g, 3, 0, firstPort)
                                 Edit(g, 0, 1, "127.0.0.1") : Edit(g, 1, 1, "Frame 2") : Edit(g, 3, 1, secondPort)
                                 Edit(g, 0, 2, "")
                             End Sub)

@@ -18,6 +18,20 @@ Public Class StartTests
                  Assert.Equal(2, CInt(trap.ttiNumber))
                  Assert.Equal("fmx4100", MibData(trap.ttiEnterprise).mtsName)
                  Assert.Contains("fmxName", trap.ttsVariables)
+                 ' A second MIB file with LF line ends and no line end after its last trap: the same objects and traps again.
+                 Dim mibs = MibData, traps = TrapData, objects = iOidPos, before = iTotOidPos, trapCount = iTrapPos
+                 Dim text = Function(m As MibType) m.mtsName & " " & String.Join(".", m.mtiOID) & " " & m.mtiSyntax & " " & m.mtsAccess & " " & m.mtsDescription & m.mtsEnum
+                 Dim trapText = Function(t As TrapType) t.ttsName & " " & t.ttiEnterprise & " " & t.ttsVariables & " " & t.ttsDescription & " " & t.ttiNumber
+                 Try
+                     GetType(frmMain).GetField("sRawData", BindingFlags.NonPublic Or BindingFlags.Instance) _
+                         .SetValue(f, IO.File.ReadAllText(IO.Path.Combine(Folder, "Mibs", "FENROVIO-MIB.my")).Replace(vbCrLf, vbLf).Replace(vbLf & vbLf & "END" & vbLf, ""))
+                     iTotOidPos = iOidPos + iTotOidPos
+                     GetType(frmMain).GetMethod("ProcMibs", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, Nothing)
+                     Assert.Equal(mibs.Skip(before + 1).Take(objects).Select(text), MibData.Skip(iTotOidPos + 1).Select(text))
+                     Assert.Equal(traps.Skip(1).Select(trapText), TrapData.Skip(trapCount + 1).Select(trapText))
+                 Finally
+                     MibData = mibs : TrapData = traps : iOidPos = objects : iTotOidPos = before : iTrapPos = trapCount
+                 End Try
              End Sub)
     End Sub
 End Class
