@@ -556,9 +556,9 @@ Public Class frmUpload
         End If
         ParticularBrush = New SolidBrush(BrushColor)
         e.Graphics.FillRectangle(ParticularBrush, e.Bounds.Left, e.Bounds.Top, e.Bounds.Width, e.Bounds.Height)
-        e.Graphics.DrawString(sender.Items(e.Index).ToString, _
-                              New Font(FontFamily.GenericSansSerif, 8.25, FontStyle.Regular), _
-                              New SolidBrush(Color.Black), e.Bounds.Left, e.Bounds.Top)
+        Using LogFont As New Font(FontFamily.GenericSansSerif, 8.25, FontStyle.Regular)
+            e.Graphics.DrawString(sender.Items(e.Index).ToString, LogFont, Brushes.Black, e.Bounds.Left, e.Bounds.Top)
+        End Using
         ParticularBrush.Dispose()
         ParticularBrush = Nothing
     End Sub

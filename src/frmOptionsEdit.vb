@@ -179,7 +179,7 @@ Friend Class frmOptionsEdit
                     For iCount = 0 To UBound(sPieces, 1)
                         ' iCount reaches 4 only when every piece passes. An empty piece, as in
                         ' "1..2.3", gives Val 0 and is not "0", so it fails.
-                        If Val(sPieces(iCount)) > 255 Then Exit For
+                        If sPieces(iCount) Like "*[!0-9]*" Or Val(sPieces(iCount)) > 255 Then Exit For
                         If Val(sPieces(iCount)) = 0 And Not (sPieces(iCount) = "0") Then Exit For
                     Next
                 End If

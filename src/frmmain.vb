@@ -778,7 +778,7 @@ NoFileHandling:
         Try
 
         ' Ignore oversized messages
-        If MyTrapClient.Available <= 1024 Then
+        If udpRxTrap.Length <= 1024 Then
 
             Select Case udpRxTrap(1)
                 Case &H82S
@@ -1064,6 +1064,7 @@ NoFileHandling:
                 sTemp = Split(txtDataEntry.Text, " ")
                 If UBound(sTemp) > 64 Then
                     CHero = MsgBox("The entry you have made has more than 64 characters, which is the limit of this program", MsgBoxStyle.Information, "Data Entry Too Big")
+                    Exit Sub
                 End If
 
                 txUdpArrayAugment(iPiBerResultP) = UBound(sTemp) + 1
@@ -2055,7 +2056,7 @@ SnmpPacketProcessingExit:
 
                 Next k
 
-                If k > UBound(MibData) Then k = iRxMibStart
+                If k > sSlotAbsPos Then k = iRxMibStart
 
                 Select Case MibData(n).mtiSyntax
 
@@ -2220,7 +2221,8 @@ SnmpPacketProcessingExit:
     End Sub
 
     Public Function BERtoSInt(ByVal Index As Short, ByRef BerInt() As Byte) As Integer
-        Dim TmPDtA(3) As Byte
+        ' A fifth byte takes the leading 0 of an unsigned value of 2^31 or more
+        Dim TmPDtA(4) As Byte
         Dim li As Short
         Dim sInt As Integer
 
@@ -2497,7 +2499,7 @@ SnmpPacketProcessingExit:
 
             Case 65S ' Counter
                 iPointer = iPointer + 1
-                If udpArray(iPointer) <= 4 Then iChocolate = BERtoSInt(iPointer, udpArray)
+                If udpArray(iPointer) <= 5 Then iChocolate = BERtoSInt(iPointer, udpArray)
                 dTicks = LongToUnsigned(iChocolate)
                 sValue = CStr(dTicks)
 
@@ -2661,11 +2663,11 @@ SnmpPacketProcessingExit:
 
         ' Remove the deleted frames
         For CrNo = 0 To UBound(Options)
-            crNo2 = 0
+            crNo2 = -1
 
             crNo2 = Tree1.Nodes(Chr(CrNo + 65) & "00-0").Index
 
-            If (crNo2 <> 0) And (Len(Options(CrNo, 0)) = 0) Then
+            If (crNo2 <> -1) And (Len(Options(CrNo, 0)) = 0) Then
                 Tree1.Nodes.RemoveAt(crNo2)
             End If
 
