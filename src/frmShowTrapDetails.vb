@@ -51,12 +51,12 @@ Public Class frmShowTrapDetails
         'Insert items
         lvwTraps.BeginUpdate()
         index = 0
-        For index = 1 To UBound(Globals_Renamed.TrapData)
-            With Globals_Renamed.TrapData(index)
+        For index = 1 To UBound(TrapData)
+            With TrapData(index)
                 ' The first column holds the TrapData index. Entp shows the name of the MibData
                 ' entry at ttiEnterprise, so that must be a valid MibData index.
                 Item = New ListViewItem(CStr(index))
-                Item.SubItems.Add(Globals_Renamed.MibData(.ttiEnterprise).mtsName)
+                Item.SubItems.Add(MibData(.ttiEnterprise).mtsName)
                 Item.SubItems.Add(CStr(.ttiNumber))
                 Item.SubItems.Add(.ttsName)
                 Item.SubItems.Add(.ttsVariables)

@@ -56,7 +56,7 @@ Public Class ListingTests
         OnUi(Sub()
                  Dim f = Browser()
                  Dim kept As Boolean, filled As String() = Nothing, community = ""
-                 Dim firstPort = Globals_Renamed.Options(0, 3), secondPort = Globals_Renamed.Options(1, 3)
+                 Dim firstPort = PrjBrowseW.Globals.Options(0, 3), secondPort = PrjBrowseW.Globals.Options(1, 3)
                  Options(f, Sub(g)
                                 Assert.Equal(26, g.Rows.Count)
                                 kept = Edit(g, 0, 2, "127.0.0.300")
@@ -74,10 +74,10 @@ Public Class ListingTests
                  Assert.Equal("0@private", community)
                  Assert.Equal({"A00-0 Studio", "C00-0 Frame 2"}, Frames(f))
                  Dim saved = IO.File.ReadAllText(IO.Path.Combine(Folder, "IRTsnmp.ini"))
-                 Assert.StartsWith("127.0.0.1,Studio,0@public," & Globals_Renamed.Options(0, 3) & ",,,,,127.0.0.1,Frame 2,0@private,161,", saved)
-                 Dim before = CType(Globals_Renamed.Options.Clone(), String(,))
+                 Assert.StartsWith("127.0.0.1,Studio,0@public," & PrjBrowseW.Globals.Options(0, 3) & ",,,,,127.0.0.1,Frame 2,0@private,161,", saved)
+                 Dim before = CType(PrjBrowseW.Globals.Options.Clone(), String(,))
                  GetType(frmMain).GetMethod("ReadOptions", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, Nothing)
-                 Assert.Equal(before, Globals_Renamed.Options)
+                 Assert.Equal(before, PrjBrowseW.Globals.Options)
                  ' Exit leaves the frames as they are; then the first start's frames come back.
                  Options(f, Sub(g) Edit(g, 1, 0, "Lost"), save:=False)
                  Assert.Equal({"A00-0 Studio", "C00-0 Frame 2"}, Frames(f))

@@ -1,6 +1,6 @@
 Option Strict Off
 Option Explicit On
-Module Globals_Renamed
+Module Globals
 
 	Public Const accNone As Short = 0
 	Public Const accRead As Short = 1
