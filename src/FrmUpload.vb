@@ -167,7 +167,7 @@ Public Class frmUpload
         End If
 
         sFileName = "currentBoot"
-        Call StartSending(&H1)
+        Call StartSending(TftpRrq)
         ' Only one receive is outstanding at a time. Tftp_DataArrival posts the next one.
         TftpClient.BeginReceive(AddressOf TftpHandling, 0)
     End Sub
@@ -240,9 +240,8 @@ Public Class frmUpload
         ' A previous attempt may have left the stream part-way through the file.
         fsSource.Position = 0
         txtBytesSent.Text = "0"
-        ' Opcode 2 is a TFTP write request. Module commands go as opcode 1 read requests, with the
-        ' command as the file name.
-        StartSending(2)
+        ' Module commands go as read requests, with the command as the file name.
+        StartSending(TftpWrq)
         lbxLog.TopIndex = lbxLog.Items.Add("Uploading")
     End Sub
 
@@ -254,7 +253,7 @@ Public Class frmUpload
         '1D 20 00 0A 0A 00 00 00           ' Reply to the previous message
         sFileName = "burnBoot"
         TimerTftpPass2 = False
-        Call StartSending(1)
+        Call StartSending(TftpRrq)
         lbxLog.TopIndex = lbxLog.Items.Add("Copying the program to default area")
         btnReprogram.Enabled = False
         Cursor = Windows.Forms.Cursors.WaitCursor
@@ -262,7 +261,7 @@ Public Class frmUpload
 
     Private Sub btnTry_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTry.Click
         sFileName = "reconfig"
-        Call StartSending(1)
+        Call StartSending(TftpRrq)
         Cursor = Windows.Forms.Cursors.WaitCursor
     End Sub
 
@@ -362,10 +361,10 @@ Public Class frmUpload
         ' TftpBlockNo - 1 is computed as Integer, giving four bytes. At block 0 it is -1, all
         ' bytes &HFF.
         TftpBlockMin1Bytes = BitConverter.GetBytes(TftpBlockNo - 1)
-        ' Opcode 4 is an acknowledge. Opcode 5 carries the module status code in byte 3.
+        ' An error packet carries the module status code in byte 3.
         If TftpReceived(0) = 0 Then
             ' Check the type of transfer that the response is to.
-            If TftpReceived(1) = 4 Then   ' the acknowledge code is 04
+            If TftpReceived(1) = TftpAck Then
                 ' discard acknowledges with another in the queue and which are duplicated
                 If TftpReceived(2) = TftpBlockMin1Bytes(1) And TftpReceived(3) = TftpBlockMin1Bytes(0) Then
                     ' Got a response to the previous block that has not yet been dealt with
@@ -384,7 +383,7 @@ Public Class frmUpload
                     ' example, a 1024-byte file sends two full blocks, then a header-only block 3.
                     TftpBytesLastSent = fsSource.Read(FileBuf, 4, 512)
                     ' send a block with a 03, packet file contents
-                    FileBuf(1) = 3         ' send this block
+                    FileBuf(1) = TftpData
                     FileBuf(2) = TftpBlockBytes(1)
                     FileBuf(3) = TftpBlockBytes(0)
                     TftpClient.Send(FileBuf, TftpBytesLastSent + 4, TftpEndPoint)
@@ -397,11 +396,11 @@ Public Class frmUpload
                     lbxLog.TopIndex = lbxLog.Items.Add(txtBytesSent.Text & " bytes uploaded")
                     '   verify the upload - assume the file is not over 65536 blocks !
                     sFileName = "verifyBin"
-                    Call StartSending(1)
+                    Call StartSending(TftpRrq)
                     Cursor = Windows.Forms.Cursors.WaitCursor
                     lbxLog.TopIndex = lbxLog.Items.Add("Waiting for verification of upload")
                 End If   ' end of final acknowledge  or block acknowledge
-            ElseIf TftpReceived(1) = 5 Then      ' a response to a getset command
+            ElseIf TftpReceived(1) = TftpError Then      ' a response to a getset command
                 Dim Encoding As New System.Text.ASCIIEncoding
                 Dim ResponseString As String
                 ' Capture the response of a getset commands PostFile string including the leading 
@@ -425,7 +424,7 @@ Public Class frmUpload
                         sFileName = "reconfig"
                         ' Once the copy is done, reconfig restarts the module on the default
                         ' program.
-                        Call StartSending(1)
+                        Call StartSending(TftpRrq)
                         ' refresh the page when the reconfig is complete
                     Case &H12                   ' Reconfig check, verify complete reboot done, termination packet received from the bootptr
                         '1D 20 00 0A 0A 00 00 00           ' original file provider from file stream
@@ -484,7 +483,7 @@ Public Class frmUpload
                        MsgBoxStyle.Information, "Verify Timeout")
             Case "currentBoot"
                 ' The currentBoot status request is re-sent on every tick until a reply arrives.
-                StartSending(1)
+                StartSending(TftpRrq)
             Case "reconfig"
                 lbxLog.TopIndex = lbxLog.Items.Add("! The request to change the operating program timed out.")
                 MsgBox("The request to change the operating program timed out.", MsgBoxStyle.Information, _

@@ -129,7 +129,7 @@ Module Globals
 	Public Options(25, 3) As String
 	
 	'---- Win API declares
-	Public Const TVS_NOTOOLTIPS As Integer = &H80S 'noTip128
+	Public Const TVS_NOTOOLTIPS As Integer = &H80
 	 'GetWindowLong() and SetWindowLong() constants
 	Public Const GWL_STYLE As Integer = (-16)
 
@@ -151,7 +151,7 @@ Module Globals
 		' mtiOID(0) holds the number of components that follow, so 25 slots leave room for 24
 		' components. Entry 0 has none.
 		ReDim MibData(0).mtiOID(24)
-		MibData(0).mtiSyntax = 254
+		MibData(0).mtiSyntax = synDstr
 		MibData(0).mtsName = "?"
 		MibData(0).mtiOID(0) = 0
 		For i As Short = 1 To 9
@@ -190,26 +190,25 @@ Module Globals
 		MibData(7).mtsName = "sysServices"
 		MibData(8).mtsName = "ifNumber"
 		MibData(9).mtsName = "enterprises"
-		' Syntax codes match the syn constants: 254 is synDstr, 6 synOID, 67 synTime, 2 synInt.
-		MibData(1).mtiSyntax = 254
-		MibData(2).mtiSyntax = 6
-		MibData(3).mtiSyntax = 67
-		MibData(4).mtiSyntax = 254
-		MibData(5).mtiSyntax = 254
-		MibData(6).mtiSyntax = 254
-		MibData(7).mtiSyntax = 2
-		MibData(8).mtiSyntax = 2
-		MibData(9).mtiSyntax = 6
-		' Access codes match the acc constants. Only sysName (2, accBoth) is writable.
-		MibData(1).mtsAccess = 1
-		MibData(2).mtsAccess = 1
-		MibData(3).mtsAccess = 1
-		MibData(4).mtsAccess = 1
-		MibData(5).mtsAccess = 2
-		MibData(6).mtsAccess = 1
-		MibData(7).mtsAccess = 1
-		MibData(8).mtsAccess = 1
-		MibData(9).mtsAccess = 1
+		MibData(1).mtiSyntax = synDstr
+		MibData(2).mtiSyntax = synOID
+		MibData(3).mtiSyntax = synTime
+		MibData(4).mtiSyntax = synDstr
+		MibData(5).mtiSyntax = synDstr
+		MibData(6).mtiSyntax = synDstr
+		MibData(7).mtiSyntax = synInt
+		MibData(8).mtiSyntax = synInt
+		MibData(9).mtiSyntax = synOID
+		' Only sysName is writable.
+		MibData(1).mtsAccess = accRead
+		MibData(2).mtsAccess = accRead
+		MibData(3).mtsAccess = accRead
+		MibData(4).mtsAccess = accRead
+		MibData(5).mtsAccess = accBoth
+		MibData(6).mtsAccess = accRead
+		MibData(7).mtsAccess = accRead
+		MibData(8).mtsAccess = accRead
+		MibData(9).mtsAccess = accRead
 		MibData(1).mtsDescription = "A textual description of the entity. This value should include the full name and version identification of the system's  hardware type, software operating-system, and networking software. It is mandatory that this only contain printable ASCII characters."
 		MibData(2).mtsDescription = "The vendor's authoritative identification of the network management subsystem contained in the entity. This value is allocated within the SMI enterprises subtree (1.3.6.1.4.1) and provides an easy and unambiguous means for determining `what kind of box' is being managed. For example, if vendor `Flintstones, Inc.' was assigned the subtree 1.3.6.1.4.1.4242, it could assign the identifier 1.3.6.1.4.1.4242.1.1 to its `Fred Router '."
 		MibData(3).mtsDescription = "The time (in hundredths of a second) since the network management portion of the system was last re-initialized."

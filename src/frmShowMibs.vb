@@ -7,10 +7,10 @@ Public Class frmShowMibs
 		Dim Index As Short
 		If Len(txtFind.Text) > 0 Then
             ' MibData is used from index 1, and entry N is list row N-1 because rows are added in
-            ' that order. The first entry with syntax 6, OID element 7 above 1 and a name
+            ' that order. The first entry with syntax OID, OID element 7 above 1 and a name
             ' containing the typed text wins.
             For Index = 1 To UBound(MibData)
-                If (MibData(Index).mtiSyntax = 6) And (MibData(Index).mtiOID(7) > 1) And (InStr(MibData(Index).mtsName, txtFind.Text) > 0) Then Exit For
+                If (MibData(Index).mtiSyntax = synOID) And (MibData(Index).mtiOID(7) > 1) And (InStr(MibData(Index).mtsName, txtFind.Text) > 0) Then Exit For
 			Next 
 			' With no match the loop ends at UBound + 1, so the list is not scrolled.
 			If Index <= UBound(MibData) Then lvwMibs.TopItem = lvwMibs.Items(Index - 1)
@@ -101,24 +101,24 @@ Public Class frmShowMibs
                 ' Unlisted syntax codes show as their number. The text "Enum" is matched in
                 ' lvwMibs_MouseUp, so changing it here stops the value popup.
                 Select Case .mtiSyntax
-                    Case 4 : SynText = "OCTET"
-                    Case 254 : SynText = "DisplayStr"
-                    Case 2 : SynText = "Integer"
-                    Case 5 : SynText = "Null"
-                    Case 6 : SynText = "OID"
-                    Case 16 : SynText = "Enum"
-                    Case 22 : SynText = "Sequence"
-                    Case 65 : SynText = "Counter"
-                    Case 64 : SynText = "IPAddress"
-                    Case 67 : SynText = "Time"
-                    Case 255 : SynText = "PhysAddress"
+                    Case synStr : SynText = "OCTET"
+                    Case synDstr : SynText = "DisplayStr"
+                    Case synInt : SynText = "Integer"
+                    Case synNull : SynText = "Null"
+                    Case synOID : SynText = "OID"
+                    Case synEnum : SynText = "Enum"
+                    Case synSeq : SynText = "Sequence"
+                    Case synCtr : SynText = "Counter"
+                    Case synIP : SynText = "IPAddress"
+                    Case synTime : SynText = "Time"
+                    Case synPhys : SynText = "PhysAddress"
                     Case Else : SynText = CStr(.mtiSyntax)
                 End Select
                 Select Case .mtsAccess
-                    Case 0 : ItemText = "None"
-                    Case 1 : ItemText = "Read"
-                    Case 2 : ItemText = "Both"
-                    Case 3 : ItemText = "Write"
+                    Case accNone : ItemText = "None"
+                    Case accRead : ItemText = "Read"
+                    Case accBoth : ItemText = "Both"
+                    Case accWrite : ItemText = "Write"
                     Case Else : ItemText = ""
                 End Select
                 Item = New ListViewItem(CStr(index))

@@ -239,9 +239,9 @@ Friend Class frmMain
             iTxInstance = 0
 
             ' Adjust the window style of the tree view
-            iPos = GetWindowLong(Tree1.Handle, -16)
+            iPos = GetWindowLong(Tree1.Handle, GWL_STYLE)
 
-            SetWindowLong(Tree1.Handle, -16, iPos Or 128)
+            SetWindowLong(Tree1.Handle, GWL_STYLE, iPos Or TVS_NOTOOLTIPS)
 
         End With
 
@@ -577,7 +577,7 @@ NoFileHandling:
 
             If Mid(sTempOidLine, p + 1, 17) = "OBJECT IDENTIFIER" Then
                 MibData(lp).mtiSyntax = tSmiSyntax.smiOID
-                MibData(lp).mtsAccess = 0
+                MibData(lp).mtsAccess = ctsNoAccess
             Else
                 ' Populate the syntax tag
                 If InStr(1, sTempOidLine, "INTEGER", CompareMethod.Text) Then
@@ -906,10 +906,10 @@ NoFileHandling:
                         ProcSequence(udpRxTrap, iBerPointer, sTypeTrans, iInstance, iIndex)
 
                         Select Case iIndex
-                            Case 2
+                            Case sysObjectID
                                 sSysObjectId = sTypeTrans
 
-                            Case 5
+                            Case sysName
                                 sSysName = sTypeTrans
 
                             Case Else
@@ -1433,7 +1433,7 @@ NoFileHandling:
             mnuPollStop()
         End If
 
-        If iLastRequest <> 161 Then
+        If iLastRequest <> lrGETNEXT Then
             iTxInstance = 0
 
             Dim sTempData As String
@@ -1597,7 +1597,7 @@ NoFileHandling:
             txtInfo.SelectionStart = 1000
             txtInfo.Focus()
 
-        ElseIf iLastRequest <> 161 Then
+        ElseIf iLastRequest <> lrGETNEXT Then
             If ((eventArgs.X + 15) > eventArgs.Node.Bounds.X) And eventArgs.X < (eventArgs.Node.Bounds.X + eventArgs.Node.Bounds.Width) Then
                 Tree1_NodeClickSub(eventArgs.Node)
 
@@ -1657,7 +1657,7 @@ NoFileHandling:
             RemoteEndPoint.Address = Net.IPAddress.Parse(txtRxIP.Text)
             RemoteEndPoint.Port = CInt(txtRxPort.Text)
 
-            SendPacket(161)
+            SendPacket(lrGETNEXT)
 
         End If
 
@@ -1733,8 +1733,8 @@ NoFileHandling:
         sUpFrame = Chr(udpReceived(iUpBytePtr + 1))
         iUpBytePtr = iUpBytePtr + udpReceived(iUpBytePtr) + 1
 
-        ' Only a response PDU (&HA2) is processed
-        If udpReceived(iUpBytePtr) <> 162 Then GoTo SnmpPacketProcessingExit
+        ' Only a response PDU is processed
+        If udpReceived(iUpBytePtr) <> lrRESPONSE Then GoTo SnmpPacketProcessingExit
         iUpBytePtr = iUpBytePtr + 1
 
         Select Case udpReceived(iUpBytePtr)
@@ -1996,8 +1996,8 @@ NoFileHandling:
 
         Select Case iLastRequest
 
-            Case 161
-                SendPacket((161))
+            Case lrGETNEXT
+                SendPacket(lrGETNEXT)
 
             Case Else
                 iLastRequest = 0
@@ -2108,27 +2108,20 @@ SnmpPacketProcessingExit:
     End Sub
 
     Private Sub txtDataEntry_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles txtDataEntry.KeyDown
-        Dim Shift As Short ' Holds the states of the shift, ctrl & alt buttons
-        Dim keycode As Short
-        With eventArgs
-            keycode = CShort(eventArgs.KeyCode)
-            Shift = eventArgs.KeyData \ &H10000
-        End With
-
         With Tree1
-            Select Case keycode
+            Select Case eventArgs.KeyCode
 
-                Case 27 ' esc
+                Case Keys.Escape
                     txtDataEntry.Visible = False
                     .Focus()
 
-                Case 13 ' enter key
+                Case Keys.Enter
                     txtDataEntry.ReadOnly = True
                     .Focus()
-                Case 38 ' scroll up
+                Case Keys.Up
                     txtDataEntry.Visible = False
                     .Focus()
-                Case 40 ' scroll down
+                Case Keys.Down
                     txtDataEntry.Visible = False
                     .Focus()
 
@@ -2433,7 +2426,7 @@ SnmpPacketProcessingExit:
                     End If
                 Next li
 
-            Case &H40S ' IpAddress
+            Case tSmiSyntax.smiIPADDRESS
                 iPointer = iPointer + 1
                 sValue = CStr(udpArray(iPointer + 1))
 
@@ -2441,7 +2434,7 @@ SnmpPacketProcessingExit:
                     sValue = sValue & "." & CStr(udpArray(li))
 
                 Next li
-            Case &H4S ' OCTET STRING
+            Case tSmiSyntax.smiOCTETSTR
                 iPointer = iPointer + 1
                 If iIndex <> 0 Then
                     Select Case MibData(iIndex).mtiSyntax
@@ -2455,7 +2448,7 @@ SnmpPacketProcessingExit:
                             Next li
                     End Select
                 End If
-            Case &H2S ' INTEGER
+            Case tSmiSyntax.smiINT
                 iPointer = iPointer + 1
                 iChocolate = BERtoSInt(iPointer, udpArray)
                 sValue = CStr(iChocolate)
@@ -2475,7 +2468,7 @@ SnmpPacketProcessingExit:
                         Next li
                     End If
                 End If
-            Case 67S ' TimeTicks
+            Case tSmiSyntax.smiTIMETICKS
                 iPointer = iPointer + 1
 
                 iChocolate = BERtoSInt(iPointer, udpArray)
@@ -2497,7 +2490,7 @@ SnmpPacketProcessingExit:
                 iChocolate = CLng(dTicks) \ 100
                 sValue = sValue & CStr(iChocolate) & " Seconds "
 
-            Case 65S ' Counter
+            Case tSmiSyntax.smiCOUNTER
                 iPointer = iPointer + 1
                 If udpArray(iPointer) <= 5 Then iChocolate = BERtoSInt(iPointer, udpArray)
                 dTicks = LongToUnsigned(iChocolate)
