@@ -756,8 +756,7 @@ NoFileHandling:
         Dim iRxTrapIndex() As Integer
         Dim lvwTrapsItem As System.Windows.Forms.ListViewItem
         Dim iEnterprise As Integer
-        Dim tStandardNo As Integer
-        Dim unusedVar As Object
+        Dim iSpecificNo As Integer
 
         Dim sDateTime As String
         Dim RxSource As String
@@ -767,8 +766,8 @@ NoFileHandling:
         Dim sSysName As String
         Dim sTrapNo As String
         Dim sLstDat As String
-        Dim RxTrapInst As String
-        Dim sTypeTrans As String = ""
+        Dim sCommunity As String
+        Dim sValue As String = ""
 
         isTrap = False
 
@@ -792,15 +791,15 @@ NoFileHandling:
                 iBerPointer = iBerPointer + 2
 
                 ' Community string
-                RxTrapInst = System.Text.Encoding.ASCII.GetString(udpRxTrap, iBerPointer + 1, udpRxTrap(iBerPointer))
+                sCommunity = System.Text.Encoding.ASCII.GetString(udpRxTrap, iBerPointer + 1, udpRxTrap(iBerPointer))
 
                 ' Correct for frame number not having frame designator to start with -
-                If RxTrapInst.Chars(1) <> "@"c Then RxTrapInst = "0@" & RxTrapInst
+                If sCommunity.Chars(1) <> "@"c Then sCommunity = "0@" & sCommunity
 
                 ' Check that the community belongs to a configured frame
                 For iNext = 0 To UBound(Options)
                     If Len(Options(iNext, 2)) > 2 Then
-                        If String.Compare(Options(iNext, 2), 1, RxTrapInst, 1, 64, True) = 0 Then
+                        If String.Compare(Options(iNext, 2), 1, sCommunity, 1, 64, True) = 0 Then
                             isTrap = True
 
                             Exit For
@@ -815,8 +814,8 @@ NoFileHandling:
                     sDateTime = Format(Date.Now(), "dd/MM/yyyy hh:mm:ss")
 
                     ' Slot identifier from the community prefix
-                    sSlot = RxTrapInst(0)
-                    Select Case RxTrapInst(0)
+                    sSlot = sCommunity(0)
+                    Select Case sCommunity(0)
                         Case "A"c
                             sSlot = "10"
                         Case "B"c
@@ -867,11 +866,11 @@ NoFileHandling:
 
                     ' Specific trap number
                     iBerPointer = iBerPointer + udpRxTrap(iBerPointer) + 5
-                    tStandardNo = BERtoSInt(iBerPointer, udpRxTrap)
-                    RxTrapNo = CStr(tStandardNo)
+                    iSpecificNo = BERtoSInt(iBerPointer, udpRxTrap)
+                    RxTrapNo = CStr(iSpecificNo)
 
                     For iTrapIdx = 1 To UBound(TrapData)
-                        If TrapData(iTrapIdx).ttiNumber = tStandardNo And TrapData(iTrapIdx).ttiEnterprise = iEnterprise Then
+                        If TrapData(iTrapIdx).ttiNumber = iSpecificNo And TrapData(iTrapIdx).ttiEnterprise = iEnterprise Then
                             Exit For
                         End If
                     Next iTrapIdx
@@ -903,17 +902,17 @@ NoFileHandling:
                     Do While (iBerPointer < UBound(udpRxTrap))
                         ' Decode each variable binding
 
-                        ProcSequence(udpRxTrap, iBerPointer, sTypeTrans, iInstance, iIndex)
+                        ProcSequence(udpRxTrap, iBerPointer, sValue, iInstance, iIndex)
 
                         Select Case iIndex
                             Case sysObjectID
-                                sSysObjectId = sTypeTrans
+                                sSysObjectId = sValue
 
                             Case sysName
-                                sSysName = sTypeTrans
+                                sSysName = sValue
 
                             Case Else
-                                sLstDat &= iIndex & "," & sTypeTrans & "," & iInstance & ","
+                                sLstDat &= iIndex & "," & sValue & "," & iInstance & ","
 
                         End Select
 
@@ -965,122 +964,122 @@ NoFileHandling:
         End Try
 
         ' Wait for new data...
-        unusedVar = MyTrapClient.BeginReceive(AddressOf TrapHandling, 0)
+        MyTrapClient.BeginReceive(AddressOf TrapHandling, 0)
 
     End Sub
 
     ' Build the request packet and send it to the selected frame. Timer1 resends it until a reply arrives.
     Public Sub SendPacket(ByRef PType As Short)
 
-        Dim iPiBerResultP, iOIDlen As Integer
+        Dim iPduPos, iHeaderLen As Integer
 
         Dim txUdpArray(511) As Byte
-        Dim CHero As Integer
+        Dim iCnt As Integer
 
         iLastRequest = PType
 
-        For iOIDlen = 0 To UBound(budpPa)
-            txUdpArray(iOIDlen) = budpPa(iOIDlen)
-        Next iOIDlen
+        For iHeaderLen = 0 To UBound(budpPa)
+            txUdpArray(iHeaderLen) = budpPa(iHeaderLen)
+        Next iHeaderLen
 
         ' Add the community string
 
-        txUdpArray(iOIDlen) = Len(txtRxCommunity.Text)
-        iOIDlen = iOIDlen + 1
-        For CHero = 1 To Len(txtRxCommunity.Text)
-            txUdpArray(iOIDlen) = Asc(Mid(txtRxCommunity.Text, CHero, 1))
-            iOIDlen = iOIDlen + 1
-        Next CHero
+        txUdpArray(iHeaderLen) = Len(txtRxCommunity.Text)
+        iHeaderLen = iHeaderLen + 1
+        For iCnt = 1 To Len(txtRxCommunity.Text)
+            txUdpArray(iHeaderLen) = Asc(Mid(txtRxCommunity.Text, iCnt, 1))
+            iHeaderLen = iHeaderLen + 1
+        Next iCnt
 
         ' Length information for the message so far
 
-        txUdpArray(3) = iOIDlen - 4
+        txUdpArray(3) = iHeaderLen - 4
 
-        Dim txUdpArrayAugment(511) As Byte
+        Dim txUdpPdu(511) As Byte
 
-        For iPiBerResultP = 0 To UBound(budpPb)
-            txUdpArrayAugment(iPiBerResultP) = budpPb(iPiBerResultP)
-        Next iPiBerResultP
+        For iPduPos = 0 To UBound(budpPb)
+            txUdpPdu(iPduPos) = budpPb(iPduPos)
+        Next iPduPos
 
-        Dim Idx As Short
+        Dim iSyntax As Short
 
         Dim sTemp() As String
 
         If PType = tPacketEnum.ptSetDatRequest Then
 
-            OidToBERS(txUdpArrayAugment, Val(Mid(Tree1.SelectedNode.Name, 3)), iPiBerResultP)
-            iPiBerResultP = iPiBerResultP + txUdpArrayAugment(iPiBerResultP) + 1
+            OidToBERS(txUdpPdu, Val(Mid(Tree1.SelectedNode.Name, 3)), iPduPos)
+            iPduPos = iPduPos + txUdpPdu(iPduPos) + 1
 
             ' Encode the value according to the syntax of the object
-            Idx = MibData(Val(Mid(Tree1.SelectedNode.Name, 3))).mtiSyntax
+            iSyntax = MibData(Val(Mid(Tree1.SelectedNode.Name, 3))).mtiSyntax
 
-            If (Idx = tSmiSyntax.smiINT) Or (Idx = tSmiSyntax.smiENUM) Then
+            If (iSyntax = tSmiSyntax.smiINT) Or (iSyntax = tSmiSyntax.smiENUM) Then
                 ' INTEGER/ENUMERATION:
-                txUdpArrayAugment(iPiBerResultP) = tSmiSyntax.smiINT
-                iPiBerResultP = iPiBerResultP + 1
+                txUdpPdu(iPduPos) = tSmiSyntax.smiINT
+                iPduPos = iPduPos + 1
 
                 IntToBER(txtDataEntry.Text)
 
                 If (BerResult(0) = 0) Then
-                    CHero = MsgBox("Cant encode number correctly. Please try again", MsgBoxStyle.Information, "Data Entry Error")
+                    MsgBox("Cant encode number correctly. Please try again", MsgBoxStyle.Information, "Data Entry Error")
                     Exit Sub
                 End If
 
-                txUdpArrayAugment(iPiBerResultP) = BerResult(0) ' Length is the number of bytes returned
-                iPiBerResultP = iPiBerResultP + 1
-                For CHero = 1 To BerResult(0)
-                    txUdpArrayAugment(iPiBerResultP) = BerResult(CHero)
-                    iPiBerResultP = iPiBerResultP + 1
-                Next CHero
+                txUdpPdu(iPduPos) = BerResult(0) ' Length is the number of bytes returned
+                iPduPos = iPduPos + 1
+                For iCnt = 1 To BerResult(0)
+                    txUdpPdu(iPduPos) = BerResult(iCnt)
+                    iPduPos = iPduPos + 1
+                Next iCnt
 
-                iPiBerResultP = iPiBerResultP - 1
+                iPduPos = iPduPos - 1
 
-            ElseIf (Idx = tSmiSyntax.smiSTR) Or (Idx = tSmiSyntax.smiPHYSICAL) Then
+            ElseIf (iSyntax = tSmiSyntax.smiSTR) Or (iSyntax = tSmiSyntax.smiPHYSICAL) Then
                 ' DisplayString: the text is sent as characters
 
-                txUdpArrayAugment(iPiBerResultP) = tSmiSyntax.smiOCTETSTR
+                txUdpPdu(iPduPos) = tSmiSyntax.smiOCTETSTR
 
-                iPiBerResultP = iPiBerResultP + 1
+                iPduPos = iPduPos + 1
                 If (Len(txtDataEntry.Text) > 64) Then
-                    CHero = MsgBox("The entry you have made has more than 64 characters, which is the limit of this program", MsgBoxStyle.Information, "Data Entry Too Big")
+                    MsgBox("The entry you have made has more than 64 characters, which is the limit of this program", MsgBoxStyle.Information, "Data Entry Too Big")
                     Exit Sub
                 Else
 
                     ' One byte per character
-                    txUdpArrayAugment(iPiBerResultP) = Len(txtDataEntry.Text)
-                    iPiBerResultP = iPiBerResultP + 1
-                    For CHero = 1 To txUdpArrayAugment(iPiBerResultP - 1)
-                        txUdpArrayAugment(iPiBerResultP) = Asc(Mid(txtDataEntry.Text, CHero, 1))
-                        iPiBerResultP = iPiBerResultP + 1
-                    Next CHero
-                    iPiBerResultP = iPiBerResultP - 1
+                    txUdpPdu(iPduPos) = Len(txtDataEntry.Text)
+                    iPduPos = iPduPos + 1
+                    For iCnt = 1 To txUdpPdu(iPduPos - 1)
+                        txUdpPdu(iPduPos) = Asc(Mid(txtDataEntry.Text, iCnt, 1))
+                        iPduPos = iPduPos + 1
+                    Next iCnt
+                    iPduPos = iPduPos - 1
                 End If
 
-            ElseIf (Idx = tSmiSyntax.smiOCTETSTR) Then
+            ElseIf (iSyntax = tSmiSyntax.smiOCTETSTR) Then
                 ' OCTET STRING:
                 ' Entered as byte values separated by spaces.
-                txUdpArrayAugment(iPiBerResultP) = tSmiSyntax.smiOCTETSTR
-                iPiBerResultP = iPiBerResultP + 1
+                txUdpPdu(iPduPos) = tSmiSyntax.smiOCTETSTR
+                iPduPos = iPduPos + 1
                 sTemp = Split(txtDataEntry.Text, " ")
                 If UBound(sTemp) > 64 Then
-                    CHero = MsgBox("The entry you have made has more than 64 characters, which is the limit of this program", MsgBoxStyle.Information, "Data Entry Too Big")
+                    MsgBox("The entry you have made has more than 64 characters, which is the limit of this program", MsgBoxStyle.Information, "Data Entry Too Big")
                     Exit Sub
                 End If
 
-                txUdpArrayAugment(iPiBerResultP) = UBound(sTemp) + 1
-                iPiBerResultP = iPiBerResultP + 1
+                txUdpPdu(iPduPos) = UBound(sTemp) + 1
+                iPduPos = iPduPos + 1
 
-                For CHero = 0 To UBound(sTemp)
-                    txUdpArrayAugment(iPiBerResultP) = Val(sTemp(CHero)) Mod &H100S
-                    iPiBerResultP = iPiBerResultP + 1
-                Next CHero
+                For iCnt = 0 To UBound(sTemp)
+                    txUdpPdu(iPduPos) = Val(sTemp(iCnt)) Mod &H100S
+                    iPduPos = iPduPos + 1
+                Next iCnt
 
-                iPiBerResultP = iPiBerResultP - 1
+                iPduPos = iPduPos - 1
 
-            ElseIf (Idx = tSmiSyntax.smiIPADDRESS) Then
+            ElseIf (iSyntax = tSmiSyntax.smiIPADDRESS) Then
                 ' IpAddress in dotted format
-                txUdpArrayAugment(iPiBerResultP) = tSmiSyntax.smiIPADDRESS
-                iPiBerResultP = iPiBerResultP + 1
+                txUdpPdu(iPduPos) = tSmiSyntax.smiIPADDRESS
+                iPduPos = iPduPos + 1
 
                 sTemp = Split(txtDataEntry.Text, ".")
 
@@ -1090,53 +1089,52 @@ NoFileHandling:
 
                 End If
 
-                txUdpArrayAugment(iPiBerResultP) = UBound(sTemp) + 1
-                iPiBerResultP = iPiBerResultP + 1
+                txUdpPdu(iPduPos) = UBound(sTemp) + 1
+                iPduPos = iPduPos + 1
 
-                For CHero = 0 To UBound(sTemp)
+                For iCnt = 0 To UBound(sTemp)
 
-                    txUdpArrayAugment(iPiBerResultP) = Val(sTemp(CHero)) Mod &H100S
-                    iPiBerResultP = iPiBerResultP + 1
+                    txUdpPdu(iPduPos) = Val(sTemp(iCnt)) Mod &H100S
+                    iPduPos = iPduPos + 1
 
-                Next CHero
+                Next iCnt
 
-                iPiBerResultP = iPiBerResultP - 1
+                iPduPos = iPduPos - 1
 
             End If
 
             ' PDU type of the set request
-            txUdpArrayAugment(0) = tPacketEnum.ptSetDatRequest
+            txUdpPdu(0) = tPacketEnum.ptSetDatRequest
 
         Else
             ' Request the current OID with a NULL value
-            For CHero = 0 To (iRxOID(0))
-                txUdpArrayAugment(iPiBerResultP) = iRxOID(CHero)
-                iPiBerResultP = iPiBerResultP + 1
-            Next CHero
-            txUdpArrayAugment(iPiBerResultP) = tSmiSyntax.smiNULL
-            iPiBerResultP = iPiBerResultP + 1
+            For iCnt = 0 To (iRxOID(0))
+                txUdpPdu(iPduPos) = iRxOID(iCnt)
+                iPduPos = iPduPos + 1
+            Next iCnt
+            txUdpPdu(iPduPos) = tSmiSyntax.smiNULL
+            iPduPos = iPduPos + 1
 
         End If
 
         ' Enter in length data into the 4, 16 and 20 addresses.
-        txUdpArrayAugment(3) = iPiBerResultP + 1 - 4
-        txUdpArrayAugment(16) = iPiBerResultP + 1 - 17
-        txUdpArrayAugment(20) = iPiBerResultP + 1 - 21
+        txUdpPdu(3) = iPduPos + 1 - 4
+        txUdpPdu(16) = iPduPos + 1 - 17
+        txUdpPdu(20) = iPduPos + 1 - 21
 
-        ReDim Preserve txUdpArrayAugment(iPiBerResultP)
+        ReDim Preserve txUdpPdu(iPduPos)
 
         ' Reset the length byte of the message
-        CHero = txUdpArray(3)
-        txUdpArray(3) = CHero + iPiBerResultP + 1
+        txUdpArray(3) = txUdpArray(3) + iPduPos + 1
 
         iRequestId = (iRequestId + 1) Mod 128
 
-        txUdpArrayAugment(6) = iRequestId
+        txUdpPdu(6) = iRequestId
 
         ' Now copy the PDU behind the message header
-        For CHero = 0 To iPiBerResultP
-            txUdpArray(iOIDlen + CHero) = txUdpArrayAugment(CHero)
-        Next CHero
+        For iCnt = 0 To iPduPos
+            txUdpArray(iHeaderLen + iCnt) = txUdpPdu(iCnt)
+        Next iCnt
 
         ReDim Preserve txUdpArray(txUdpArray(3) + 3)
 
@@ -1469,11 +1467,11 @@ NoFileHandling:
 
                     If ((iSeg > 0) And (iSeg < iLim)) Then
                         iTxInstance = iSeg
-                        Tree1_DblClickSubSub()
+                        Tree1_DblClickSub()
                     End If
                 Else
                     iTxInstance = 0
-                    Tree1_DblClickSubSub()
+                    Tree1_DblClickSub()
 
                 End If
             End If
@@ -1481,22 +1479,22 @@ NoFileHandling:
 
     End Sub
 
-    Private Sub Tree1_DblClickSubSub()
+    Private Sub Tree1_DblClickSub()
         ' Shows the enumeration menu or the data entry box for the selected node.
-        Dim iObjectTpeIdr, iMibIndexDDE7 As Integer
+        Dim iSyntax, iMibIndex As Integer
         Dim sEnumList As String
         Dim arrayenumListString() As String
         Dim enumListIndex, i As Integer
 
-        iMibIndexDDE7 = Val(Tree1.SelectedNode.Name.Substring(2))
-        iObjectTpeIdr = MibData(iMibIndexDDE7).mtiSyntax
+        iMibIndex = Val(Tree1.SelectedNode.Name.Substring(2))
+        iSyntax = MibData(iMibIndex).mtiSyntax
 
-        Select Case iObjectTpeIdr
+        Select Case iSyntax
 
             Case tSmiSyntax.smiENUM
 
                 ' Enum data type setting code
-                sEnumList = MibData(iMibIndexDDE7).mtsEnum
+                sEnumList = MibData(iMibIndex).mtsEnum
 
                 For i = 1 To Len(sEnumList)
                     If (Mid(sEnumList, i, 1) < " ") Then
@@ -1510,7 +1508,6 @@ NoFileHandling:
                 arrayenumListString = Split(sEnumList, ",")
 
                 For enumListIndex = 0 To UBound(arrayenumListString)
-                    i = (arrayenumListString(enumListIndex)).IndexOf("(")
                     arrayenumListString(enumListIndex) = arrayenumListString(enumListIndex).Trim()
 
                 Next enumListIndex
@@ -1690,25 +1687,23 @@ NoFileHandling:
         iRxIndex = 0
         On Error Resume Next
 
-        Dim nodeOneOrOther As System.Windows.Forms.TreeNode
+        Dim rxNode As System.Windows.Forms.TreeNode
         Dim iUpBytePtr, iOidPtr, iUp As Integer
         Dim sUpFrame As String
-        Dim sUDPArray() As String
-        Dim iCnt As Short
+        Dim sColumns() As String
         Dim iErrIndex As Short
         Dim iErrStatus As Short = 0
-        Dim iOidLength As Short
+        Dim iInstance As Short
 
-        Dim treeBranchKey, tBerData As String
-        Dim lngNewData As String = ""
+        Dim treeBranchKey, sMibName As String
+        Dim sNewData As String = ""
         Dim ItemIcon As String
-        Dim sColmLinData As String
-        Dim iUtModule As String
+        Dim sModuleKey As String
 
         Dim li, lCnt, iUt As Integer
 
         iErrIndex = 0
-        iOidLength = 0
+        iInstance = 0
         treeBranchKey = ""
 
         If (UBound(udpReceived) = 0) Then GoTo SnmpPacketProcessingExit
@@ -1786,23 +1781,23 @@ NoFileHandling:
             iRxOID(iUp - iOidPtr) = udpReceived(iUp)
         Next iUp
 
-        ProcSequence(udpReceived, iUpBytePtr, lngNewData, iOidLength, iRxIndex)
+        ProcSequence(udpReceived, iUpBytePtr, sNewData, iInstance, iRxIndex)
 
         sRxRootKey = Tree1.SelectedNode.Name
         sFrame = Mid(sRxRootKey, 1, 1)
 
-        treeBranchKey = sFrame & sUpFrame & iRxIndex & "-" & Hex(iOidLength)
-        tBerData = MibData(iRxIndex).mtsName
+        treeBranchKey = sFrame & sUpFrame & iRxIndex & "-" & Hex(iInstance)
+        sMibName = MibData(iRxIndex).mtsName
 
         If iErrStatus = 0 Then ' no error, normal operation.
 
-            If (MibData(iRxIndex).mtiOID(0) < 9) And (iOidLength = 0) Then
+            If (MibData(iRxIndex).mtiOID(0) < 9) And (iInstance = 0) Then
                 On Error Resume Next
 
-                nodeOneOrOther = Nothing
-                nodeOneOrOther = Tree1.Nodes.Find(treeBranchKey, True)(0)
+                rxNode = Nothing
+                rxNode = Tree1.Nodes.Find(treeBranchKey, True)(0)
 
-                If (nodeOneOrOther Is Nothing) Then
+                If (rxNode Is Nothing) Then
                     ' Node icon initialisation
                     ItemIcon = "3k"
 
@@ -1810,11 +1805,11 @@ NoFileHandling:
                         ItemIcon = "5k"
                     End If
 
-                    nodeOneOrOther = Tree1.Nodes.Find(sRxRootKey, True)(0).Nodes.Add(treeBranchKey, Microsoft.VisualBasic.Left((tBerData & Space(20)), 14) & " : " & lngNewData, ItemIcon, ItemIcon)
+                    rxNode = Tree1.Nodes.Find(sRxRootKey, True)(0).Nodes.Add(treeBranchKey, Microsoft.VisualBasic.Left((sMibName & Space(20)), 14) & " : " & sNewData, ItemIcon, ItemIcon)
 
                 Else
 
-                    nodeOneOrOther.Text = Microsoft.VisualBasic.Left((tBerData & Space(20)), 14) & " : " & lngNewData
+                    rxNode.Text = Microsoft.VisualBasic.Left((sMibName & Space(20)), 14) & " : " & sNewData
                 End If
             Else
 
@@ -1826,12 +1821,12 @@ NoFileHandling:
                 Next
 
                 On Error Resume Next
-                nodeOneOrOther = Nothing
+                rxNode = Nothing
 
-                nodeOneOrOther = Tree1.Nodes.Find(sFrame & sUpFrame & iRxMibStart & "-0", True)(0)
+                rxNode = Tree1.Nodes.Find(sFrame & sUpFrame & iRxMibStart & "-0", True)(0)
 
                 ' If not, add the mib tree of the module here
-                If (nodeOneOrOther Is Nothing) Then
+                If (rxNode Is Nothing) Then
                     MibTree(iRxProcOID(8), sUpFrame)
 
                 End If
@@ -1839,37 +1834,37 @@ NoFileHandling:
                 If iRxIndex = iMibSlotIndex Then
                     ' Slot entry
 
-                    iUtModule = Tree1.Nodes.Find(sFrame & sUpFrame & iRxIndex & "-0", True)(0).Parent.Name
+                    sModuleKey = Tree1.Nodes.Find(sFrame & sUpFrame & iRxIndex & "-0", True)(0).Parent.Name
 
                     On Error Resume Next
-                    nodeOneOrOther = Nothing
-                    nodeOneOrOther = Tree1.Nodes.Find(treeBranchKey, True)(0)
+                    rxNode = Nothing
+                    rxNode = Tree1.Nodes.Find(treeBranchKey, True)(0)
 
-                    If (nodeOneOrOther Is Nothing) Then
-                        nodeOneOrOther = Tree1.Nodes.Find(iUtModule, True)(0).Nodes.Add(treeBranchKey, "Slot " & iOidLength & "  :  " & lngNewData, "6k", "7k")
+                    If (rxNode Is Nothing) Then
+                        rxNode = Tree1.Nodes.Find(sModuleKey, True)(0).Nodes.Add(treeBranchKey, "Slot " & iInstance & "  :  " & sNewData, "6k", "7k")
                     Else
-                        nodeOneOrOther.Text = "Slot " & iOidLength & Microsoft.VisualBasic.Left(("  :  " & lngNewData & Space(20)), 20)
+                        rxNode.Text = "Slot " & iInstance & Microsoft.VisualBasic.Left(("  :  " & sNewData & Space(20)), 20)
                     End If
 
-                    If lngNewData <> "noAgent" And lngNewData <> "fenrovioPSU" Then
-                        nodeOneOrOther.ForeColor = System.Drawing.Color.Red
+                    If sNewData <> "noAgent" And sNewData <> "fenrovioPSU" Then
+                        rxNode.ForeColor = System.Drawing.Color.Red
                     Else
-                        nodeOneOrOther.ForeColor = System.Drawing.Color.Black
+                        rxNode.ForeColor = System.Drawing.Color.Black
                     End If
 
                     ' Before leaving remove the Number node
                     Tree1.Nodes.Find(sFrame & sUpFrame & iMibSlotNumberIndex & "-0", True)(0).Remove()
 
                     ' Bring the node into view
-                    nodeOneOrOther.EnsureVisible()
+                    rxNode.EnsureVisible()
                 ElseIf iRxIndex <> iMibSlotNumberIndex Then
 
                     treeBranchKey = sFrame & sUpFrame & iRxIndex & "-0"
 
-                    nodeOneOrOther = Nothing
-                    nodeOneOrOther = Tree1.Nodes.Find(treeBranchKey, True)(0)
+                    rxNode = Nothing
+                    rxNode = Tree1.Nodes.Find(treeBranchKey, True)(0)
 
-                    If (nodeOneOrOther Is Nothing) Then
+                    If (rxNode Is Nothing) Then
 
                         ' Objects not in the mib files are added under their closest parent
                         If MibData(iRxIndex).mtsDescription = "New" Then
@@ -1891,19 +1886,19 @@ NoFileHandling:
 
                             Select Case MibData(iRxIndex).mtiSyntax
                                 Case tSmiSyntax.smiSEQ, 0
-                                    sColmLinData = "9k"
+                                    ItemIcon = "9k"
                                 Case Else
                                     ' Node icon initialisation
                                     If MibData(iRxIndex).mtsAccess > ctsReadOnly Then
-                                        sColmLinData = "5k"
+                                        ItemIcon = "5k"
                                     Else
-                                        sColmLinData = "3k"
+                                        ItemIcon = "3k"
                                     End If
 
                             End Select
 
-                            nodeOneOrOther = Tree1.Nodes.Find(sFrame & sUpFrame & CStr(li) & "-0", True)(0).Nodes.Add(treeBranchKey, Microsoft.VisualBasic.Left((MibData(iRxIndex).mtsName & Space(20)), 20), sColmLinData, sColmLinData)
-                            nodeOneOrOther.ForeColor = System.Drawing.Color.Green
+                            rxNode = Tree1.Nodes.Find(sFrame & sUpFrame & CStr(li) & "-0", True)(0).Nodes.Add(treeBranchKey, Microsoft.VisualBasic.Left((MibData(iRxIndex).mtsName & Space(20)), 20), ItemIcon, ItemIcon)
+                            rxNode.ForeColor = System.Drawing.Color.Green
 
                         End If
 
@@ -1911,50 +1906,50 @@ NoFileHandling:
 
                     ' Add the data from the returned values.
                     If iLastRequest = tPacketEnum.ptSetDatRequest Then
-                        If iOidLength = 0 Then
-                            If Len(tBerData) > 20 Then 'Text is not clipped.
-                                nodeOneOrOther.Text = tBerData & ": " & lngNewData
+                        If iInstance = 0 Then
+                            If Len(sMibName) > 20 Then 'Text is not clipped.
+                                rxNode.Text = sMibName & ": " & sNewData
                             Else
-                                nodeOneOrOther.Text = Microsoft.VisualBasic.Left((tBerData & Space(20)), 20) & ": " & lngNewData
+                                rxNode.Text = Microsoft.VisualBasic.Left((sMibName & Space(20)), 20) & ": " & sNewData
                             End If
                         Else
-                            sUDPArray = Split(nodeOneOrOther.Text, ":")
-                            sUDPArray(iOidLength) = Microsoft.VisualBasic.Left((" " & lngNewData & Space(20)), Len(sUDPArray(0)))
-                            nodeOneOrOther.Text = Join(sUDPArray, ":")
+                            sColumns = Split(rxNode.Text, ":")
+                            sColumns(iInstance) = Microsoft.VisualBasic.Left((" " & sNewData & Space(20)), Len(sColumns(0)))
+                            rxNode.Text = Join(sColumns, ":")
                         End If
 
                     Else
 
                         li = 20 ' item width
 
-                        Select Case iOidLength
+                        Select Case iInstance
 
                             Case 2
-                                nodeOneOrOther.Text = (Microsoft.VisualBasic.Left((nodeOneOrOther.Text & Space(li)), (li + li + 1))) & ": " & Microsoft.VisualBasic.Left((lngNewData & Space(li)), (li - 1))
+                                rxNode.Text = (Microsoft.VisualBasic.Left((rxNode.Text & Space(li)), (li + li + 1))) & ": " & Microsoft.VisualBasic.Left((sNewData & Space(li)), (li - 1))
                             Case 0
-                                If Len(tBerData) >= li Then
-                                    nodeOneOrOther.Text = tBerData & ": " & lngNewData
+                                If Len(sMibName) >= li Then
+                                    rxNode.Text = sMibName & ": " & sNewData
                                 Else
-                                    nodeOneOrOther.Text = Microsoft.VisualBasic.Left((tBerData & Space(20)), 20) & ": " & lngNewData
+                                    rxNode.Text = Microsoft.VisualBasic.Left((sMibName & Space(20)), 20) & ": " & sNewData
                                 End If
                             Case 1
-                                nodeOneOrOther.Text = Microsoft.VisualBasic.Left((tBerData & Space(li)), li) & ": " & lngNewData
+                                rxNode.Text = Microsoft.VisualBasic.Left((sMibName & Space(li)), li) & ": " & sNewData
                             Case Is > 11
-                                nodeOneOrOther.Text = nodeOneOrOther.Text & Microsoft.VisualBasic.Left((": " & lngNewData & Space(li)), li)
-                                sUDPArray = Split(nodeOneOrOther.Text, ":")
-                                For lCnt = 0 To UBound(sUDPArray)
-                                    sUDPArray(lCnt) = Microsoft.VisualBasic.Left((" " & Trim(sUDPArray(lCnt)) & Space(18)), 16)
+                                rxNode.Text = rxNode.Text & Microsoft.VisualBasic.Left((": " & sNewData & Space(li)), li)
+                                sColumns = Split(rxNode.Text, ":")
+                                For lCnt = 0 To UBound(sColumns)
+                                    sColumns(lCnt) = Microsoft.VisualBasic.Left((" " & Trim(sColumns(lCnt)) & Space(18)), 16)
                                 Next lCnt
-                                nodeOneOrOther.Text = Join(sUDPArray, ":")
+                                rxNode.Text = Join(sColumns, ":")
                             Case Else
-                                nodeOneOrOther.Text = nodeOneOrOther.Text & ": " & Microsoft.VisualBasic.Left((lngNewData & Space(li)), li - 1)
+                                rxNode.Text = rxNode.Text & ": " & Microsoft.VisualBasic.Left((sNewData & Space(li)), li - 1)
                         End Select
                     End If
 
                     ' The update menu is enabled by the update mode value
                     If iRxIndex = iMibUpdateIndex Then
-                        iUt = lngNewData.IndexOf("(")
-                        If Val(lngNewData.Substring(iUt + 1)) < 14 Then
+                        iUt = sNewData.IndexOf("(")
+                        If Val(sNewData.Substring(iUt + 1)) < 14 Then
                             mnuUpdate.Enabled = True
                         Else
                             mnuUpdate.Enabled = False
@@ -1981,10 +1976,10 @@ NoFileHandling:
                     iStats(1) = (iStats(1) + 1) Mod 4294967296.0
 
                 Case 3  ' badValue (3) wrong syntax
-                    iCnt = MsgBox("The module has reported a bad value in the last message. No action took place.", MsgBoxStyle.Information, "Set Error")
+                    MsgBox("The module has reported a bad value in the last message. No action took place.", MsgBoxStyle.Information, "Set Error")
                     iStats(2) = (iStats(2) + 1) Mod 4294967296.0
                 Case 4  ' readOnly (4)
-                    iCnt = MsgBox("The module has reported that this object is not Writeable. No action took place.", MsgBoxStyle.Information, "Set Error")
+                    MsgBox("The module has reported that this object is not Writeable. No action took place.", MsgBoxStyle.Information, "Set Error")
                     iStats(3) = (iStats(3) + 1) Mod 4294967296.0
                 Case 5  ' genErr (5)
                     iStats(4) = (iStats(4) + 1) Mod 4294967296.0
@@ -2018,17 +2013,17 @@ SnmpPacketProcessingExit:
 
     ' Adds the mib entries of a module to the tree below its slot.
     Private Sub MibTree(ByRef iModIdent As Short, ByVal sSlot As String)
-        Dim k, n, sSlotAbsPos As Short
-        Dim iPositon As Short
-        Dim udpArray(24) As Short
+        Dim k, n, iModuleEnd As Short
+        Dim iPosition As Short
+        Dim iParentOID(24) As Short
         Dim newNode As System.Windows.Forms.TreeNode
-        Dim unKnownImage, solIcon As String
+        Dim sSelectedIcon, sIcon As String
         Dim iSlotIdent As Integer
 
         ' Find the last mib entry of the module
         For iSlotIdent = iRxMibStart To UBound(MibData)
             If MibData(iSlotIdent).mtiOID(8) = iModIdent Then
-                sSlotAbsPos = iSlotIdent
+                iModuleEnd = iSlotIdent
 
             End If
         Next iSlotIdent
@@ -2038,46 +2033,46 @@ SnmpPacketProcessingExit:
 
         k = 0
 
-        For n = iRxMibStart + 1 To sSlotAbsPos
+        For n = iRxMibStart + 1 To iModuleEnd
             If MibData(n).mtiOID(8) = iModIdent Then
 
                 ' OID of the parent entry
-                udpArray(0) = MibData(n).mtiOID(0) - 1
-                For k = 1 To udpArray(0)
-                    udpArray(k) = MibData(n).mtiOID(k)
+                iParentOID(0) = MibData(n).mtiOID(0) - 1
+                For k = 1 To iParentOID(0)
+                    iParentOID(k) = MibData(n).mtiOID(k)
                 Next k
 
                 ' Find the parent entry
-                For k = iRxMibStart To sSlotAbsPos
-                    For iPositon = 0 To udpArray(0)
-                        If udpArray(iPositon) <> MibData(k).mtiOID(iPositon) Then Exit For
-                    Next iPositon
-                    If iPositon = (udpArray(0) + 1) Then Exit For
+                For k = iRxMibStart To iModuleEnd
+                    For iPosition = 0 To iParentOID(0)
+                        If iParentOID(iPosition) <> MibData(k).mtiOID(iPosition) Then Exit For
+                    Next iPosition
+                    If iPosition = (iParentOID(0) + 1) Then Exit For
 
                 Next k
 
-                If k > sSlotAbsPos Then k = iRxMibStart
+                If k > iModuleEnd Then k = iRxMibStart
 
                 Select Case MibData(n).mtiSyntax
 
                     Case tSmiSyntax.smiSEQ
-                        solIcon = "9k"
-                        unKnownImage = "9k"
+                        sIcon = "9k"
+                        sSelectedIcon = "9k"
                     Case 0 ' no syntax
-                        solIcon = "9k"
-                        unKnownImage = "9k"
+                        sIcon = "9k"
+                        sSelectedIcon = "9k"
                     Case Else
                         If MibData(n).mtsAccess > ctsReadOnly Then
-                            solIcon = "5k"
-                            unKnownImage = "5k"
+                            sIcon = "5k"
+                            sSelectedIcon = "5k"
                         Else
-                            solIcon = "3k"
-                            unKnownImage = "3k"
+                            sIcon = "3k"
+                            sSelectedIcon = "3k"
 
                         End If
                 End Select
 
-                newNode = Tree1.Nodes.Find(sFrame & sSlot & k & "-0", True)(0).Nodes.Add(sFrame & sSlot & n & "-0", Microsoft.VisualBasic.Left((MibData(n).mtsName & Space(20)), 20), solIcon, unKnownImage)
+                newNode = Tree1.Nodes.Find(sFrame & sSlot & k & "-0", True)(0).Nodes.Add(sFrame & sSlot & n & "-0", Microsoft.VisualBasic.Left((MibData(n).mtsName & Space(20)), 20), sIcon, sSelectedIcon)
             End If
         Next n
 
@@ -2215,26 +2210,23 @@ SnmpPacketProcessingExit:
 
     Public Function BERtoSInt(ByVal Index As Short, ByRef BerInt() As Byte) As Integer
         ' A fifth byte takes the leading 0 of an unsigned value of 2^31 or more
-        Dim TmPDtA(4) As Byte
+        Dim bValue(4) As Byte
         Dim li As Short
-        Dim sInt As Integer
 
         ' Sign extension
         If BerInt(Index + 1) > 127 Then
-            TmPDtA(1) = &HFFS
-            TmPDtA(2) = &HFFS
-            TmPDtA(3) = &HFFS
+            bValue(1) = &HFFS
+            bValue(2) = &HFFS
+            bValue(3) = &HFFS
 
         End If
 
         For li = 1 To BerInt(Index)
-            TmPDtA(BerInt(Index) - li) = BerInt(li + Index)
+            bValue(BerInt(Index) - li) = BerInt(li + Index)
 
         Next li
 
-        sInt = BitConverter.ToInt32(TmPDtA, 0)
-
-        Return sInt
+        Return BitConverter.ToInt32(bValue, 0)
 
     End Function
 
@@ -2256,48 +2248,47 @@ SnmpPacketProcessingExit:
     ' Called from: SendPacket
     ' Values up to &H7FFF are encoded.
     Public Sub OidToBERS(ByRef bTarget() As Byte, ByVal iFromIndex As Integer, ByVal iToIndex As Integer)
-        ' replaceByte1 - the sub identifier value, replaceByte2 - the position in the output.
-        Dim replaceByte1, replaceByte2 As Short
+        Dim iSubId, iOutPos As Short
         Dim iCnt As Short
 
-        replaceByte2 = 1
+        iOutPos = 1
 
         For iCnt = 1 To MibData(iFromIndex).mtiOID(0)
 
             If MibData(iFromIndex).mtiOID(iCnt) > &H7FS Then
-                replaceByte1 = MibData(iFromIndex).mtiOID(iCnt)
+                iSubId = MibData(iFromIndex).mtiOID(iCnt)
 
-                Select Case replaceByte1
+                Select Case iSubId
                     Case &H4000S To &H7FFFS
-                        bTarget(iToIndex + replaceByte2) = (replaceByte1 \ &H4000S) + &H80S
-                        replaceByte1 = replaceByte1 Mod &H4000
-                        replaceByte2 += 1
+                        bTarget(iToIndex + iOutPos) = (iSubId \ &H4000S) + &H80S
+                        iSubId = iSubId Mod &H4000
+                        iOutPos += 1
 
-                        bTarget(iToIndex + replaceByte2) = (replaceByte1 \ &H80S) + &H80S
-                        replaceByte1 = (replaceByte1 Mod &H80S)
-                        replaceByte2 += 1
+                        bTarget(iToIndex + iOutPos) = (iSubId \ &H80S) + &H80S
+                        iSubId = (iSubId Mod &H80S)
+                        iOutPos += 1
 
-                        bTarget(iToIndex + replaceByte2) = replaceByte1
+                        bTarget(iToIndex + iOutPos) = iSubId
 
                     Case &H80S To &H3FFFS
-                        bTarget(iToIndex + replaceByte2) = (replaceByte1 \ &H80S) + &H80S
-                        replaceByte1 = replaceByte1 Mod &H80S
-                        replaceByte2 += 1
-                        bTarget(iToIndex + replaceByte2) = replaceByte1
+                        bTarget(iToIndex + iOutPos) = (iSubId \ &H80S) + &H80S
+                        iSubId = iSubId Mod &H80S
+                        iOutPos += 1
+                        bTarget(iToIndex + iOutPos) = iSubId
                 End Select
 
             Else
                 ' Plain number simply set
-                bTarget(iToIndex + replaceByte2) = (MibData(iFromIndex).mtiOID(iCnt))
+                bTarget(iToIndex + iOutPos) = (MibData(iFromIndex).mtiOID(iCnt))
 
             End If
 
-            replaceByte2 = replaceByte2 + 1
+            iOutPos = iOutPos + 1
 
         Next iCnt
 
-        bTarget(iToIndex) = replaceByte2
-        bTarget(iToIndex + replaceByte2) = iTxInstance
+        bTarget(iToIndex) = iOutPos
+        bTarget(iToIndex + iOutPos) = iTxInstance
 
     End Sub
 
@@ -2355,9 +2346,9 @@ SnmpPacketProcessingExit:
     Private Sub ProcSequence(ByRef udpArray() As Byte, ByVal iPointer As Short, ByRef sValue As String, ByRef iInstance As Short, ByRef iIndex As Short)
         Dim li, lCnt As Short
         Dim iListNum As Integer
-        Dim iChocolate As Integer
+        Dim iValue As Integer
         Dim dTicks As Double
-        Dim objectLine1() As Integer
+        Dim iValueOID() As Integer
         Dim sListing() As String
 
         sValue = ""
@@ -2403,23 +2394,23 @@ SnmpPacketProcessingExit:
         Select Case udpArray(iPointer)
 
             Case tSmiSyntax.smiOID
-                objectLine1 = New Integer(24) {}
+                iValueOID = New Integer(24) {}
                 iPointer = iPointer + 1
-                BerToOID(iPointer, udpArray, objectLine1)
+                BerToOID(iPointer, udpArray, iValueOID)
 
-                For li = 1 To objectLine1(0)
-                    sValue = sValue & CStr(objectLine1(li)) & "."
+                For li = 1 To iValueOID(0)
+                    sValue = sValue & CStr(iValueOID(li)) & "."
 
                 Next li
 
                 ' Show the name of the object where it is known
                 For li = 1 To UBound(MibData)
-                    For lCnt = 0 To objectLine1(0)
-                        If objectLine1(lCnt) <> MibData(li).mtiOID(lCnt) Then Exit For
+                    For lCnt = 0 To iValueOID(0)
+                        If iValueOID(lCnt) <> MibData(li).mtiOID(lCnt) Then Exit For
 
                     Next lCnt
 
-                    If lCnt = objectLine1(0) + 1 Then
+                    If lCnt = iValueOID(0) + 1 Then
                         sValue = MibData(li).mtsName
                         Exit For
 
@@ -2450,8 +2441,8 @@ SnmpPacketProcessingExit:
                 End If
             Case tSmiSyntax.smiINT
                 iPointer = iPointer + 1
-                iChocolate = BERtoSInt(iPointer, udpArray)
-                sValue = CStr(iChocolate)
+                iValue = BERtoSInt(iPointer, udpArray)
+                sValue = CStr(iValue)
 
                 ' Show the name of an enumerated value
                 If (iIndex <> 0) Then
@@ -2462,7 +2453,7 @@ SnmpPacketProcessingExit:
                         ' The label whose number in brackets is the value
                         For li = 0 To UBound(sListing)
                             iListNum = sListing(li).IndexOf("(")
-                            If (iListNum > 0) AndAlso (Val(sListing(li).Substring(iListNum + 1)) = iChocolate) Then
+                            If (iListNum > 0) AndAlso (Val(sListing(li).Substring(iListNum + 1)) = iValue) Then
                                 sValue = sListing(li).Substring(0, iListNum)
                             End If
                         Next li
@@ -2471,29 +2462,29 @@ SnmpPacketProcessingExit:
             Case tSmiSyntax.smiTIMETICKS
                 iPointer = iPointer + 1
 
-                iChocolate = BERtoSInt(iPointer, udpArray)
-                sValue = CStr(iChocolate)
+                iValue = BERtoSInt(iPointer, udpArray)
+                sValue = CStr(iValue)
 
-                dTicks = LongToUnsigned(iChocolate)
-                iChocolate = CLng(dTicks) \ 8640000
-                sValue = CStr(iChocolate) & " Days "
+                dTicks = LongToUnsigned(iValue)
+                iValue = CLng(dTicks) \ 8640000
+                sValue = CStr(iValue) & " Days "
 
-                dTicks -= iChocolate * 8640000
-                iChocolate = CLng(dTicks) \ 360000
-                sValue = sValue & CStr(iChocolate) & " Hours "
+                dTicks -= iValue * 8640000
+                iValue = CLng(dTicks) \ 360000
+                sValue = sValue & CStr(iValue) & " Hours "
 
-                dTicks -= iChocolate * 360000
-                iChocolate = CLng(dTicks) \ 6000
-                sValue = sValue & CStr(iChocolate) & " Minutes "
+                dTicks -= iValue * 360000
+                iValue = CLng(dTicks) \ 6000
+                sValue = sValue & CStr(iValue) & " Minutes "
 
-                dTicks -= iChocolate * 6000
-                iChocolate = CLng(dTicks) \ 100
-                sValue = sValue & CStr(iChocolate) & " Seconds "
+                dTicks -= iValue * 6000
+                iValue = CLng(dTicks) \ 100
+                sValue = sValue & CStr(iValue) & " Seconds "
 
             Case tSmiSyntax.smiCOUNTER
                 iPointer = iPointer + 1
-                If udpArray(iPointer) <= 5 Then iChocolate = BERtoSInt(iPointer, udpArray)
-                dTicks = LongToUnsigned(iChocolate)
+                If udpArray(iPointer) <= 5 Then iValue = BERtoSInt(iPointer, udpArray)
+                dTicks = LongToUnsigned(iValue)
                 sValue = CStr(dTicks)
 
         End Select
