@@ -306,9 +306,7 @@ Friend Class frmMain
         Next NewObj
 
         ' Add About items
-        Dim mnuAboutItem7 As New ToolStripMenuItem(My.Application.Info.CompanyName)
-
-        mnuAbout.DropDownItems.Add(mnuAboutItem7)
+        mnuAbout.DropDownItems.Add(My.Application.Info.CompanyName)
 
         mnuAbout.DropDownItems.Add(My.Application.Info.ProductName)
 
@@ -319,8 +317,6 @@ Friend Class frmMain
         mnuAbout.DropDownItems.Add("Version " & My.Application.Info.Version.Major & ":" & My.Application.Info.Version.Minor & ":" & My.Application.Info.Version.Revision)
 
         mnuAbout.DropDownItems.Add("Local IP is  " & IPv4Address)
-
-        mnuAboutItem7 = Nothing
 
         ' Set up Stats Menu
 
@@ -418,7 +414,6 @@ NoFileHandling:
 
     Private Sub frmMain_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         Dim dirArray(0) As String
-        Dim dummy As Integer
 
         ' Set up the UDP socket
         Try
@@ -432,7 +427,7 @@ NoFileHandling:
         dirArray(0) = Dir(My.Application.Info.DirectoryPath & "\Mibs\*.my", FileAttribute.Normal)
 
         If dirArray(0) = "" Then
-            dummy = MsgBox("Directory \Mibs does not exist or there are no Mib files in it. Exiting program")
+            MsgBox("Directory \Mibs does not exist or there are no Mib files in it. Exiting program")
             Me.Close()
         End If
 
@@ -1254,7 +1249,6 @@ NoFileHandling:
 
     ' The trap list is shown below the tree, which is shortened to make room for it.
     Public Sub mnuTrapsOn()
-        Dim lngTrap2 As Object
         Dim Listview As ListView
 
         Listview = lvwTrapsView
@@ -1279,7 +1273,7 @@ NoFileHandling:
             End Try
 
             ' Start reading the traps.
-            lngTrap2 = MyTrapClient.BeginReceive(AddressOf TrapHandling, 0)
+            MyTrapClient.BeginReceive(AddressOf TrapHandling, 0)
 
             ' Set up the screen.
 
@@ -1357,8 +1351,6 @@ NoFileHandling:
     ' Procedure Type: Event
     ' Purpose: Resend the UDP packet until a reply arrives, give up after the retries.
     Private Sub Timer1_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Timer1.Tick
-        Dim iResponse As Short
-
         iRetryCount = iRetryCount + 1
         If iRetryCount > 2 Then
 
@@ -1375,7 +1367,7 @@ NoFileHandling:
                 mnuPollStop()
             End If
 
-            iResponse = MsgBox("The request has timed out without a reply", MsgBoxStyle.Information, "Time Out")
+            MsgBox("The request has timed out without a reply", MsgBoxStyle.Information, "Time Out")
 
         Else
             SendPacket(iLastRequest)
@@ -1552,11 +1544,6 @@ NoFileHandling:
     End Sub
 
     Private Sub Tree1_MouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles Tree1.MouseDown
-        Dim Button, Shift As Short
-
-        Button = eventArgs.Button \ &H100000
-        Shift = System.Windows.Forms.Control.ModifierKeys \ &H10000
-
         ' used for placing the entry boxes
         lMouseX = eventArgs.X
         lMouseY = eventArgs.Y
@@ -1564,14 +1551,10 @@ NoFileHandling:
     End Sub
 
     Private Sub Tree1_NodeClick(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles Tree1.NodeMouseClick
-        Dim Button As Short
-
-        Button = eventArgs.Button \ &H100000
-
         If Timer2.Enabled Then
             mnuPollStop()
 
-        ElseIf Button = MouseButtons.Right \ &H100000 Then
+        ElseIf eventArgs.Button = MouseButtons.Right Then
             ' Right click shows the description of the object
 
             txtInfo.Text = (MibData(Val(eventArgs.Node.Name.Substring(2))).mtsName) + " :" + vbCrLf + (MibData(Val(eventArgs.Node.Name.Substring(2))).mtsDescription)
@@ -1608,7 +1591,6 @@ NoFileHandling:
     '--------------------------------------------------------------
     Private Sub Tree1_NodeClickSub(ByVal Node As System.Windows.Forms.TreeNode)
 
-        Dim Response As Short
         Dim iFrame As Integer
 
         System.Windows.Forms.Application.DoEvents()
@@ -1628,7 +1610,7 @@ NoFileHandling:
         txtRxPort.Text = Options(iFrame, 3)
 
         If Len(IPv4Address) = 0 Then
-            Response = MsgBox("No IPv4 addresses were found on this computer. No frames are contactable", MsgBoxStyle.Information, "No IP Address")
+            MsgBox("No IPv4 addresses were found on this computer. No frames are contactable", MsgBoxStyle.Information, "No IP Address")
             Exit Sub
         End If
 
@@ -2626,69 +2608,69 @@ SnmpPacketProcessingExit:
 
         My.Forms.frmOptionsEdit.ShowDialog()
 
-        Dim CrNo As Short
-        Dim crNo2 As Short
-        Dim localCr As System.Windows.Forms.TreeNode
+        Dim iFrame As Short
+        Dim iNodeIndex As Short
+        Dim frameNode As System.Windows.Forms.TreeNode
         On Error Resume Next
 
         ' Add the new frames
-        For CrNo = 0 To UBound(Options)
-            localCr = Nothing
+        For iFrame = 0 To UBound(Options)
+            frameNode = Nothing
 
-            If Len(Options(CrNo, 0)) Then
-                localCr = Tree1.Nodes(Chr(CrNo + 65) & "00-0")
+            If Len(Options(iFrame, 0)) Then
+                frameNode = Tree1.Nodes(Chr(iFrame + 65) & "00-0")
                 ' if the node does not exist, add it.
-                If localCr Is Nothing Then
-                    localCr = Tree1.Nodes.Add(Chr(CrNo + 65) & "00-0", Options(CrNo, 1), "6k", "7k")
-                    localCr.ForeColor = System.Drawing.Color.Red
+                If frameNode Is Nothing Then
+                    frameNode = Tree1.Nodes.Add(Chr(iFrame + 65) & "00-0", Options(iFrame, 1), "6k", "7k")
+                    frameNode.ForeColor = System.Drawing.Color.Red
                 End If
             End If
-        Next CrNo
+        Next iFrame
 
         ' Remove the deleted frames
-        For CrNo = 0 To UBound(Options)
-            crNo2 = -1
+        For iFrame = 0 To UBound(Options)
+            iNodeIndex = -1
 
-            crNo2 = Tree1.Nodes(Chr(CrNo + 65) & "00-0").Index
+            iNodeIndex = Tree1.Nodes(Chr(iFrame + 65) & "00-0").Index
 
-            If (crNo2 <> -1) And (Len(Options(CrNo, 0)) = 0) Then
-                Tree1.Nodes.RemoveAt(crNo2)
+            If (iNodeIndex <> -1) And (Len(Options(iFrame, 0)) = 0) Then
+                Tree1.Nodes.RemoveAt(iNodeIndex)
             End If
 
-        Next CrNo
+        Next iFrame
 
         ' Update the names of the frames
-        For CrNo = 0 To UBound(Options)
-            If Len(Options(CrNo, 0)) Then
+        For iFrame = 0 To UBound(Options)
+            If Len(Options(iFrame, 0)) Then
 
-                Tree1.Nodes(Chr(CrNo + 65) & "00-0").Text = Options(CrNo, 1)
+                Tree1.Nodes(Chr(iFrame + 65) & "00-0").Text = Options(iFrame, 1)
 
             End If
-        Next CrNo
+        Next iFrame
 
     End Sub
 
     Private Sub mnuClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuClear.Click
         ' This procedure removes the nodes below the frame or slot of the selection.
-        Dim sCr As String
-        Dim CharCntr As Integer
+        Dim sKey As String
+        Dim iNode As Integer
 
-        sCr = Tree1.SelectedNode.Name
+        sKey = Tree1.SelectedNode.Name
 
-        If CStr(Val(sCr.Substring(2))) = sMibSlotOidIndex Then
+        If CStr(Val(sKey.Substring(2))) = sMibSlotOidIndex Then
             ' Already at the slot level
-        ElseIf sCr(1) = "0"c Then
-            Tree1.SelectedNode = Tree1.Nodes.Find(sCr(0) & "00-0", True)(0)
+        ElseIf sKey(1) = "0"c Then
+            Tree1.SelectedNode = Tree1.Nodes.Find(sKey(0) & "00-0", True)(0)
 
         Else
 
-            Tree1.SelectedNode = Tree1.Nodes.Find(sCr(0) & "0" & sMibSlotOidIndex & "-" & sCr(1), True)(0)
+            Tree1.SelectedNode = Tree1.Nodes.Find(sKey(0) & "0" & sMibSlotOidIndex & "-" & sKey(1), True)(0)
 
         End If
 
-        For CharCntr = Tree1.SelectedNode.Nodes.Count - 1 To 0 Step -1
-            Tree1.SelectedNode.Nodes(CharCntr).Remove()
-        Next CharCntr
+        For iNode = Tree1.SelectedNode.Nodes.Count - 1 To 0 Step -1
+            Tree1.SelectedNode.Nodes(iNode).Remove()
+        Next iNode
 
     End Sub
 
@@ -2703,42 +2685,42 @@ SnmpPacketProcessingExit:
     Private Sub Timers_SetUp()
         Dim CommandData As String
 
-        Dim specificCommand() As String
-        Dim SearchAddress As Integer
+        Dim sArgs() As String
+        Dim iArg As Integer
 
         CommandData = Command()
         If Len(CommandData) > 0 Then
 
-            specificCommand = Split(CommandData, ",")
-            For SearchAddress = 0 To UBound(specificCommand)
-                If specificCommand(SearchAddress).StartsWith("T1") Then
-                    Dim IndexValue As Integer
-                    Dim IndexResult As Integer
+            sArgs = Split(CommandData, ",")
+            For iArg = 0 To UBound(sArgs)
+                If sArgs(iArg).StartsWith("T1") Then
+                    Dim iEquals As Integer
+                    Dim iValue As Integer
 
-                    IndexValue = specificCommand(SearchAddress).IndexOf("=")
-                    IndexResult = Val(specificCommand(SearchAddress).Substring(IndexValue + 1))
+                    iEquals = sArgs(iArg).IndexOf("=")
+                    iValue = Val(sArgs(iArg).Substring(iEquals + 1))
 
-                    If IndexResult > 0 Then Timer1.Interval = IndexResult * 1000
+                    If iValue > 0 Then Timer1.Interval = iValue * 1000
 
-                ElseIf specificCommand(SearchAddress).StartsWith("T2") Then
+                ElseIf sArgs(iArg).StartsWith("T2") Then
 
-                    Dim IndexValue As Integer
-                    Dim IndexResult As Integer
+                    Dim iEquals As Integer
+                    Dim iValue As Integer
 
-                    IndexValue = specificCommand(SearchAddress).IndexOf("=")
-                    IndexResult = Val(specificCommand(SearchAddress).Substring(IndexValue + 1))
+                    iEquals = sArgs(iArg).IndexOf("=")
+                    iValue = Val(sArgs(iArg).Substring(iEquals + 1))
 
-                    If IndexResult > 0 Then PollTime = IndexResult
+                    If iValue > 0 Then PollTime = iValue
 
-                ElseIf specificCommand(SearchAddress).StartsWith("T3") Then
+                ElseIf sArgs(iArg).StartsWith("T3") Then
 
-                    Dim IndexValue As Integer
-                    Dim IndexResult As Integer
+                    Dim iEquals As Integer
+                    Dim iValue As Integer
 
-                    IndexValue = specificCommand(SearchAddress).IndexOf("=")
-                    IndexResult = Val(specificCommand(SearchAddress).Substring(IndexValue + 1))
+                    iEquals = sArgs(iArg).IndexOf("=")
+                    iValue = Val(sArgs(iArg).Substring(iEquals + 1))
 
-                    If IndexResult > 6 Then UpdateTime = IndexResult
+                    If iValue > 6 Then UpdateTime = iValue
 
                 End If
             Next
