@@ -175,7 +175,7 @@ Public Class frmUpload
     Private Sub txtFileName_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFileName.Click
 
         Dim OpenFileDlg As New OpenFileDialog
-        Dim FileExample As FileInfo
+        Dim SelectedFile As FileInfo
         Dim TestBuf() As Byte        ' read buf for the platform ID
         Dim i As Integer
 
@@ -196,13 +196,13 @@ Public Class frmUpload
 
         ' Display the dialog box and read the contents of the file selected
         If OpenFileDlg.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then
-            MsgBox("No useable file was selected. Upload will be abandoned", MsgBoxStyle.Information Or 0, _
+            MsgBox("No useable file was selected. Upload will be abandoned", MsgBoxStyle.Information, _
                     "No Selected File")
         Else
             Try
                 fsSource = New FileStream(OpenFileDlg.FileName, FileMode.Open, FileAccess.Read)
             Catch e2 As Exception
-                MsgBox("The file could not be read:" & e2.Message, MsgBoxStyle.Information Or 0, " File Open Error")
+                MsgBox("The file could not be read:" & e2.Message, MsgBoxStyle.Information, " File Open Error")
                 Return
             End Try
             '  Ignore the old type BER when looking at the firmware ID as we already 
@@ -215,7 +215,7 @@ Public Class frmUpload
             For i = 0 To SOIdBER(0)
                 If TestBuf(i) <> SOIdBER(i) Then
                     MsgBox("The file selected is not for an " & txtType.Text & " module.", _
-                           MsgBoxStyle.Information Or 0, " File Content Error")
+                           MsgBoxStyle.Information, " File Content Error")
                     fsSource.Close()
                     Exit Sub
                 End If
@@ -223,13 +223,13 @@ Public Class frmUpload
             ' we now know that the file selection is for the relevant 
             ' module. now update the form.
             fsSource.Position = 0                ' what if the file is empty e.g. nul characters ?
-            FileExample = New System.IO.FileInfo(OpenFileDlg.FileName)
-            txtFileName.Text = FileExample.Name
-            txtFileSize.Text = FileExample.Length
-            txtDateSaved.Text = FileExample.LastWriteTime
+            SelectedFile = New System.IO.FileInfo(OpenFileDlg.FileName)
+            txtFileName.Text = SelectedFile.Name
+            txtFileSize.Text = SelectedFile.Length
+            txtDateSaved.Text = SelectedFile.LastWriteTime
             If Not fsSource Is Nothing Then
                 btnUpload.Enabled = True
-                lbxLog.TopIndex = lbxLog.Items.Add(FileExample.Name & " selected for upload")
+                lbxLog.TopIndex = lbxLog.Items.Add(SelectedFile.Name & " selected for upload")
             End If
         End If
     End Sub

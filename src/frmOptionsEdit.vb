@@ -1,9 +1,7 @@
-Imports VB = Microsoft.VisualBasic
-
 Friend Class frmOptionsEdit
     Inherits System.Windows.Forms.Form
 
-    Private Sub frmOptions_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+    Private Sub frmOptionsEdit_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Dim iLooper As Integer
 
         ' The column order must match the second index of Options and the column numbers used in
@@ -70,7 +68,7 @@ Friend Class frmOptionsEdit
             dgvOptions(1, 0).Value = ""
             dgvOptions(2, 0).Value = "0@public"
             dgvOptions(3, 0).Value = "161"
-            iLooper = MsgBox("The list is empty, so a default row has been inserted", MsgBoxStyle.Information, "Empty List")
+            MsgBox("The list is empty, so a default row has been inserted", MsgBoxStyle.Information, "Empty List")
         End If
 
         ' This needs one grid row for every Options row. The user cannot add or delete rows, so
@@ -166,7 +164,6 @@ Friend Class frmOptionsEdit
     Private Sub dgvOptions_CellValidating(sender As Object, e As DataGridViewCellValidatingEventArgs) Handles dgvOptions.CellValidating
         Dim iCount As Integer
         Dim sPieces() As String
-        Dim iCtr As Integer = 0
 
         iCount = 0          ' counter to determine that the four dotted components are present in an IP address
 
@@ -192,7 +189,7 @@ Friend Class frmOptionsEdit
         ElseIf e.ColumnIndex = 2 Then
             ' Community and Port are required only on rows that have an address.
             If Len(dgvOptions.Item(0, e.RowIndex).Value.ToString) <> 0 Then
-                If Len(e.FormattedValue) = 0 And Len(e.FormattedValue) = 0 Then
+                If Len(e.FormattedValue) = 0 Then
                     MsgBox("A valid entry is required here", MsgBoxStyle.Exclamation, "Entry Needed")
                     e.Cancel = True
                 End If

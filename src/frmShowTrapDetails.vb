@@ -14,7 +14,7 @@ Public Class frmShowTrapDetails
 		lvwTraps.Height = Me.Height - 53
 	End Sub
 	
-	Private Sub frmShowMibs_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+	Private Sub frmShowTrapDetails_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
 		Dim index As Integer
 		Dim ColH1, ColH2, ColH3, ColH4, ColH5, ColH6 As ColHeader
 		Dim Item As ListViewItem
