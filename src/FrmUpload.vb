@@ -329,8 +329,12 @@ Public Class frmUpload
             ' receive chain stops here.
             Exit Sub
         Catch ExceptItem As SocketException
-            ' An unreachable report, as while the module reboots, ends only this receive.
-            TftpClient.BeginReceive(AddressOf TftpHandling, 0)
+            ' An unreachable report, as while the module reboots, ends only this receive. Mono may
+            ' also report the socket's closing so, and then the chain ends.
+            Try
+                TftpClient.BeginReceive(AddressOf TftpHandling, 0)
+            Catch Closed As ObjectDisposedException
+            End Try
         Catch ExceptItem As Exception
             MsgBox(ExceptItem.Message)
         End Try
